@@ -189,7 +189,7 @@ Partial Public Class ClsSITZ
                 .mudtHINBAN(0).mdecGENKA = CDec(Item.intGENKA)
                 .mudtHINBAN(0).mdecPRES = CDec(Item.intPRES)
                 .mudtHINBAN(0).mintITAK = Item.intITAK
-                strCol = Fncﾊﾞｲﾄｶｯﾄ(Item.strCOLONAME, 10)
+                strCol = Fncバイトカット(Item.strCOLONAME, 10)
                 .mudtHINBAN(0).mdecTEIKA = Item.decTEIKA
                 .mudtHINBAN(0).mstrCOLOR = strCol
                 .mudtHINBAN(0).mintSIZEPAT = Item.intSIZEPAT
@@ -270,7 +270,7 @@ Partial Public Class ClsSITZ
             .mbln有効(HINBAN_ITAK) = True
             .mudtHINBAN(0).mintITAK = Item.intITAK
 
-            strCol = Fncﾊﾞｲﾄｶｯﾄ(Item.strCOLONAME, 10)
+            strCol = Fncバイトカット(Item.strCOLONAME, 10)
 
             .mbln有効(HINBAN_TEIKA) = True
             .mudtHINBAN(0).mdecTEIKA = Item.decTEIKA
@@ -376,8 +376,8 @@ Partial Public Class ClsSITZ
         strUPDATE_SQL = ""
         strINSERT_SQL = ""
 
-        strCol = Fncﾊﾞｲﾄｶｯﾄ(Item.strCOLONAME, 10)
-        strSize = Fncﾊﾞｲﾄｶｯﾄ(Item.strSIZENAME, 10)
+        strCol = Fncバイトカット(Item.strCOLONAME, 10)
+        strSize = Fncバイトカット(Item.strSIZENAME, 10)
 
         '店舗固定
         If mintSyohnTenpoLock = 1 Then
@@ -478,8 +478,8 @@ Partial Public Class ClsSITZ
 
         'SQL文編集
         strUPDATE_SQL = ""
-        strCol = Fncﾊﾞｲﾄｶｯﾄ(Item.strCOLONAME, 10)
-        strSize = Fncﾊﾞｲﾄｶｯﾄ(Item.strSIZENAME, 10)
+        strCol = Fncバイトカット(Item.strCOLONAME, 10)
+        strSize = Fncバイトカット(Item.strSIZENAME, 10)
 
         With mobjSyohn
 

@@ -285,6 +285,11 @@ Partial Public Class ClsSITZ
         End Try
     End Function
 
+    Shared Sub New()
+        ' .NET has Shift_JIS, which Fncバイトカット uses, only once the code-page encodings are registered.
+        System.Text.Encoding.RegisterProvider(System.Text.CodePagesEncodingProvider.Instance)
+    End Sub
+
     Private Function Fncバイトカット(ByVal strDATA As String, _
                                      ByVal intBYTE As Integer) As String
 
@@ -585,7 +590,6 @@ Partial Public Class ClsSITZ
         ndrdMate.Close()
     End Function
 
-    Private Const C_PGMID As String = "clsSITZ"
     Private Const C_PGMID_M As String = "clsSITZM"       '　2016/05/23
     Private Const C_PGMID_T As String = "clsSITZT"       '　2016/05/23
 

@@ -1,0 +1,62 @@
+''' <summary>
+''' What the table objects (clsSYOHN, clsHINBAN, clsTAGTR, ...) share: the connection, the
+''' common object and the transaction ClsSITZ gives them, and the values of the statement that
+''' their last sub..._SQL builder left in strSQL.
+''' </summary>
+Public MustInherit Class mclsTableBase
+
+    Public mcnnMate As OracleConnection
+    Public mobjcommDB As mclsCommDB
+    Public mtrnOracle As OracleTransaction
+
+    Private mlstValues As New List(Of OracleParameter)
+
+    ''' <summary>Starts the values of a new statement.</summary>
+    Protected Sub subValues_Clear()
+        mlstValues = New List(Of OracleParameter)
+    End Sub
+
+    ''' <summary>Keeps a value for the statement being built and returns its bind name.</summary>
+    Protected Function V(ByVal strName As String, ByVal objValue As Object) As String
+        mlstValues.Add(New OracleParameter(strName, objValue))
+        Return ":" & strName
+    End Function
+
+    Private Function FncCommand(ByVal strSQL As String) As OracleCommand
+        Dim cmd As New OracleCommand(strSQL, mcnnMate)
+        cmd.Transaction = mtrnOracle
+        For Each prm As OracleParameter In mlstValues
+            cmd.Parameters.AddWithValue(prm.ParameterName, prm.Value)
+        Next
+        Return cmd
+    End Function
+
+    ''' <summary>
+    ''' Runs strSQL with the values kept for it. On failure the SQL is logged and False returned;
+    ''' the transaction is left to its owner.
+    ''' </summary>
+    Public Function FncSQL_write_Exec_No(ByVal strSQL As String) As Boolean
+        Return FncSQL_Count_Exec(strSQL) >= 0
+    End Function
+
+    ''' <summary>As FncSQL_write_Exec_No, returning the rows changed, or -1 on failure.</summary>
+    Protected Function FncSQL_Count_Exec(ByVal strSQL As String) As Integer
+        Try
+            Return FncCommand(strSQL).ExecuteNonQuery()
+        Catch ex As Exception
+            mobjcommDB.psbログ出力ERR(Me.GetType().Name, strSQL, ex)
+            Return -1
+        End Try
+    End Function
+
+    ''' <summary>Reads strSQL with the values kept for it; Nothing (and a log line) on failure.</summary>
+    Protected Function FncSQL_Read(ByVal strSQL As String) As OracleDataReader
+        Try
+            Return FncCommand(strSQL).ExecuteReader()
+        Catch ex As Exception
+            mobjcommDB.psbログ出力ERR(Me.GetType().Name, strSQL, ex)
+            Return Nothing
+        End Try
+    End Function
+
+End Class
