@@ -483,6 +483,7 @@ Partial Public Class ClsSITZ
                 ReDim Preserve mudtKeyT(mintMax)
 
                 'キー情報
+                mudtKeyT(mintMax).udtKey = mudtKey
                 With mudtKeyT(mintMax).udtKey
                     .intKUBN = mdrdMate.Item("KUBN")
                     .intSIIRE = mdrdMate.Item("SIIRE")

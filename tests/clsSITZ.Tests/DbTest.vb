@@ -48,6 +48,25 @@ Public MustInherit Class DbTest
         Return If(drc.Count = 0, Nothing, drc(0)(0))
     End Function
 
+    Protected Const KEY As String = "KAISYA,S_DATE,TENPO,KUBN,SIIRE,SEQ,DDATE,DENP,"
+
+    Protected Sub SetKey(ByVal intS_DATE As Integer, ByVal intTENPO As Integer, ByVal intKUBN As Integer, ByVal intSIIRE As Integer, ByVal intSEQ As Integer, ByVal intDDATE As Integer, ByVal intDENP As Integer)
+        With mobjSITZ.mudtKey
+            .intS_DATE = intS_DATE : .intTENPO = intTENPO : .intKUBN = intKUBN : .intSIIRE = intSIIRE
+            .intSEQ = intSEQ : .intDDATE = intDDATE : .intDENP = intDENP
+        End With
+    End Sub
+
+    ''' <summary>The first column of strSQL's rows, as numbers.</summary>
+    Protected Function Nums(ByVal strSQL As String, ByVal ParamArray objValues() As Object) As Decimal()
+        Return Rows(strSQL, objValues).Cast(Of DataRow).Select(Function(r) CDec(r(0))).ToArray()
+    End Function
+
+    Protected Function LogText() As String
+        Dim strPath = IO.Path.Combine(AppContext.BaseDirectory, "clsCommDB.log")
+        Return If(IO.File.Exists(strPath), IO.File.ReadAllText(strPath), "")
+    End Function
+
     Private Function Cmd(ByVal strSQL As String, ByVal objValues() As Object) As OracleCommand
         Dim cmdSQL As New OracleCommand(strSQL, mcnn)
         For i As Integer = 0 To objValues.Length - 1

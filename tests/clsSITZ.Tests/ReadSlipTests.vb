@@ -2,8 +2,6 @@
 Public Class ReadSlipTests
     Inherits DbTest
 
-    Private Const KEY As String = "KAISYA,S_DATE,TENPO,KUBN,SIIRE,SEQ,DDATE,DENP,"
-
     <Fact>
     Public Sub DataGet_reads_header_lines_and_SITZN_values_with_the_sign_of_KUBN_2()
         Ins("SITZT", KEY & "GYO,TKOSU,TDKEI,TUKEI,MEMO,CYOUAI", 1, 20261201, 10, 2, 300, 5, 20261130, 777, 999, -3D, -250D, -400D, "返品", 0)
