@@ -218,6 +218,12 @@ Partial Public Class ClsSITZ
                     .intMPOS = mdrdMate.Item("MPOS")
                     .intSIZEPAT = mdrdMate.Item("SIZEPAT")
 
+                    ' What the line posted to stock, reversed when it is changed or deleted.
+                    .lngJan_Old = .lngJAN
+                    .decZKOSU_Old = .decKOSU
+                    .decZDKEI_Old = .decDKEI
+                    .decZUKEI_Old = .decUKEI
+
                     ' NFLAG is only in the SELECT when mbln単価対応値引 is True. This read must use the
                     ' same flag, or Item fails on the missing column.
                     If mbln単価対応値引 = True Then

@@ -23,14 +23,25 @@ Public Class mclsBUNPAI
     Public mudtBUNPAI(0) As BUNPAI_Data
 
     Public Sub sub分配_Clear_All()
-        Throw New NotImplementedException()
+        mudtBUNPAI(0) = New BUNPAI_Data
     End Sub
 
+    ''' <summary>Deletes the rows of KAISYA, BFLAG, SDATE, DENP.</summary>
     Public Sub sub分配_Delete_SQL(ByRef strSQL As String)
-        Throw New NotImplementedException()
+        subValues_Clear()
+        strSQL = "DELETE FROM BUNPAI WHERE KAISYA = " & V("KAISYA", mintKAISYA) & " AND BFLAG = " & V("BFLAG", mintBFLAG) _
+            & " AND SDATE = " & V("SDATE", mintSDATE) & " AND DENP = " & V("DENP", mintDENP)
     End Sub
 
+    ''' <summary>Inserts element intIdx.</summary>
     Public Sub sub分配_Insert_SQL(ByVal intIdx As Integer, ByRef strSQL As String)
-        Throw New NotImplementedException()
+        subValues_Clear()
+        With mudtBUNPAI(intIdx)
+            strSQL = FncInsert_SQL("BUNPAI", {"KAISYA", "BFLAG", "SDATE", "DENP", "TENPO", "MGYO", "GYO", "HINBAN", "COLONO",
+                "SIZENO", "JAN", "OUTTENPO", "KOSU", "SETDATE", "KOSDATE", "KOSTIME", "TNMTNO", "PGMID"},
+                New Object() {mintKAISYA, mintBFLAG, mintSDATE, mintDENP, .mintTENPO, .mintMGYO, .mintGYO, .mstrHINBAN, .mintCOLONO,
+                .mintSIZENO, .mlngJAN, .mintOUTTENPO, .mintKOSU, mobjcommDB.mintSYSDATE, mobjcommDB.mintSYSDATE,
+                mobjcommDB.mintSYSDATE_Time, mintTNMTNO, mstrPGMID})
+        End With
     End Sub
 End Class

@@ -22,6 +22,24 @@ Public MustInherit Class mclsTableBase
         Return ":" & strName
     End Function
 
+    ''' <summary>"INSERT INTO strTable (columns) VALUES (binds)", keeping the values.</summary>
+    Protected Function FncInsert_SQL(ByVal strTable As String, ByVal strColumns() As String, ByVal objValues() As Object) As String
+        Dim strBinds(strColumns.Length - 1) As String
+        For i As Integer = 0 To strColumns.Length - 1
+            strBinds(i) = V(strColumns(i), objValues(i))
+        Next
+        Return "INSERT INTO " & strTable & " (" & String.Join(", ", strColumns) & ") VALUES (" & String.Join(", ", strBinds) & ")"
+    End Function
+
+    ''' <summary>"column = bind, ..." for the columns whose flag is set (every one without flags).</summary>
+    Protected Function FncSet_SQL(ByVal strColumns() As String, ByVal objValues() As Object, Optional ByVal blnFlags() As Boolean = Nothing) As String
+        Dim lstSet As New List(Of String)
+        For i As Integer = 0 To strColumns.Length - 1
+            If blnFlags Is Nothing OrElse blnFlags(i) Then lstSet.Add(strColumns(i) & " = " & V(strColumns(i), objValues(i)))
+        Next
+        Return String.Join(", ", lstSet)
+    End Function
+
     Private Function FncCommand(ByVal strSQL As String) As OracleCommand
         Dim cmd As New OracleCommand(strSQL, mcnnMate)
         cmd.Transaction = mtrnOracle

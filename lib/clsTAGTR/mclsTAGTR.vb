@@ -57,23 +57,69 @@ Public Class mclsTAGTR
     Public mstrPGMID As String
     Public mudtTAGTR(0) As TAGTR_Data
 
+    Private mblnCM As Boolean   'TAGTR has the CM1, CM2 and TEIKA columns
+
+    Private Function FncColumns() As String()
+        Dim strColumns() As String = {"LABELNO", "NDATE", "TANTO", "ITAK", "MAKER", "BUMON", "BUMONNM", "JAN", "JANNM",
+            "TOKUBAI", "KOSU", "UKIN", "UKINS", "DKIN", "DKINS", "HINBAN", "COLONO", "COLONM", "SIZENO", "SIZENM", "KISETU",
+            "MEMO1", "MEMO2", "KISETUNM", "HINKUBNNM"}
+        Return If(mblnCM, strColumns.Concat({"CM1", "CM2", "TEIKA"}).ToArray(), strColumns)
+    End Function
+
+    Private Function FncValues() As Object()
+        With mudtTAGTR(0)
+            Dim objValues() As Object = {.mintLABELNO, .mintNDATE, .mlngTANTO, .mintITAK, .mintMaker, .mintBUMON, .mstrBUMONNm,
+                .mlngJAN, .mstrJANNM, .mintTOKUBAI, .mdecKOSU, .mdecUKIN, .mdecUKINS, .mdecDKIN, .mdecDKINS, .mstrHINBAN,
+                .mintCOLONO, .mstrCOLONM, .mintSIZENO, .mstrSIZENM, .mintKISETU, .mstrMEMO1, .mstrMEMO2, .mstrKISETUNM, .mstrHINKUBNNM}
+            Return If(mblnCM, objValues.Concat(New Object() {.mintCM1, .mintCM2, .mdecTEIKA}).ToArray(), objValues)
+        End With
+    End Function
+
+    Private Shared ReadOnly mstrKEYS() As String = {"KAISYA", "S_DATE", "TENPO", "DENPNO", "KUBN", "SIIRE", "DENP", "SEQ", "GYO", "MGYO"}
+
+    Private Function FncKeys() As Object()
+        Return New Object() {mintKAISYA, mintS_DATE, mintTENPO, mintDENPNO, mintKUBN, mintSIIRE, mintDENP, mintSEQ, mintGYO, mintMGYO}
+    End Function
+
     Public Sub subTAG_Clear_All()
-        Throw New NotImplementedException()
+        mudtTAGTR(0) = New TAGTR_Data
     End Sub
 
+    ''' <summary>Probes TAGTR for the CM1 column and remembers whether it is there.</summary>
     Public Sub SubTAGTR_CMTEIKA_Check()
-        Throw New NotImplementedException()
+        subValues_Clear()
+        mblnCM = FncSQL_Read("SELECT CM1 FROM TAGTR WHERE ROWNUM = 1") IsNot Nothing
     End Sub
 
+    ''' <summary>Deletes the row of the record keys.</summary>
     Public Sub subTAG_Delete_SQL(ByRef strSQL As String)
-        Throw New NotImplementedException()
+        subValues_Clear()
+        Dim lstWhere As New List(Of String)
+        Dim objKeys() As Object = FncKeys()
+        For i As Integer = 0 To mstrKEYS.Length - 1
+            lstWhere.Add(mstrKEYS(i) & " = " & V(mstrKEYS(i), objKeys(i)))
+        Next
+        strSQL = "DELETE FROM TAGTR WHERE " & String.Join(" AND ", lstWhere)
     End Sub
 
     Public Sub subTAG_Insert_SQL(ByRef strSQL As String)
-        Throw New NotImplementedException()
+        subValues_Clear()
+        strSQL = FncInsert_SQL("TAGTR", mstrKEYS.Concat(FncColumns()).Concat({"SETDATE", "KOSDATE", "KOSTIME", "TNMTNO", "PGMID"}).ToArray(),
+            FncKeys().Concat(FncValues()).Concat(New Object() {mobjcommDB.mintSYSDATE, mobjcommDB.mintSYSDATE,
+                                                               mobjcommDB.mintSYSDATE_Time, mintTNMTNO, mstrPGMID}).ToArray())
     End Sub
 
+    ''' <summary>Finds the row by KAISYA, the search keys, GYO and MGYO; writes the record keys and element 0.</summary>
     Public Sub subTAG_UpDate_SQL(ByRef strSQL As String)
-        Throw New NotImplementedException()
+        subValues_Clear()
+        strSQL = "UPDATE TAGTR SET " _
+            & FncSet_SQL(mstrKEYS.Concat(FncColumns()).Concat({"HENDATE", "KOSDATE", "KOSTIME", "TNMTNO", "PGMID"}).ToArray(),
+                         FncKeys().Concat(FncValues()).Concat(New Object() {mobjcommDB.mintSYSDATE, mobjcommDB.mintSYSDATE,
+                                                                            mobjcommDB.mintSYSDATE_Time, mintTNMTNO, mstrPGMID}).ToArray()) _
+            & " WHERE KAISYA = " & V("W_KAISYA", mintKAISYA) & " AND S_DATE = " & V("S_DATE_N", mintS_DATE_N) _
+            & " AND TENPO = " & V("TENPO_N", mintTENPO_N) & " AND DENPNO = " & V("DENPNO_N", mintDENPNO_N) _
+            & " AND KUBN = " & V("KUBN_N", mintKUBN_N) & " AND SIIRE = " & V("SIIRE_N", mintSIIRE_N) _
+            & " AND DENP = " & V("DENP_N", mintDENP_N) & " AND SEQ = " & V("SEQ_N", mintSEQ_N) _
+            & " AND GYO = " & V("W_GYO", mintGYO) & " AND MGYO = " & V("W_MGYO", mintMGYO)
     End Sub
 End Class

@@ -1,9 +1,11 @@
+Imports SITZ = clsSITZ.ClsSITZ
+
 ''' <summary>J14 payment slips and J15 SQL run for the caller.</summary>
 Public Class PaymentSlipTests
     Inherits DbTest
 
-    Private Function Entry(ByVal intKUBN As Integer, ByVal decSKEI As Decimal, Optional ByVal intchkDelete As Integer = 0) As clsSITZ.ClsSITZ.Data_KeyT
-        Dim udt As clsSITZ.ClsSITZ.Data_KeyT
+    Private Function Entry(ByVal intKUBN As Integer, ByVal decSKEI As Decimal, Optional ByVal intchkDelete As Integer = 0) As SITZ.Data_KeyT
+        Dim udt As SITZ.Data_KeyT
         udt.udtKey = mobjSITZ.mudtKey
         udt.udtKey.intKUBN = intKUBN
         udt.udtKey.intSIIRE = 300

@@ -1,0 +1,186 @@
+Imports SITZ = clsSITZ.ClsSITZ
+
+''' <summary>J2 registering, J3 registering in the caller's transaction, J5 deleting purchase slips.</summary>
+Public Class RegisterTests
+    Inherits DbTest
+
+    Private Const JAN1 As Long = 4900000000011L, JAN2 As Long = 4900000000028L, JAN3 As Long = 4900000000035L
+
+    Private Function Line(ByVal lngJAN As Long, ByVal decKOSU As Decimal, ByVal decDKIN As Decimal) As SITZ.Data_M
+        Dim udt As SITZ.Data_M
+        udt.lngJAN = lngJAN
+        udt.decKOSU = decKOSU
+        udt.decDKIN = decDKIN
+        udt.decDKEI = decKOSU * decDKIN
+        udt.decUKIN = decDKIN * 2
+        udt.decUKEI = decKOSU * decDKIN * 2
+        udt.intBUMON = 5
+        udt.intMAKER = 20
+        udt.strNAME = "商品" & lngJAN Mod 100
+        udt.strCOLONAME = "赤"
+        Return udt
+    End Function
+
+    ''' <summary>Header of a slip of store 10, supplier 300 on 2026/12/01, with the given lines.</summary>
+    Private Sub Slip(ByVal intKUBN As Integer, ByVal ParamArray udtLines() As SITZ.Data_M)
+        SetKey(20261201, 10, intKUBN, 300, 0, 20261130, 777)
+        With mobjSITZ
+            .mudtT.decTKOSU = udtLines.Sum(Function(l) l.decKOSU)
+            .mudtT.decTDKEI = udtLines.Sum(Function(l) l.decDKEI)
+            .mudtT.strMEMO = "入荷"
+            .mudtM = {New SITZ.Data_M}.Concat(udtLines).ToArray()
+            .mintM_udt_Max = udtLines.Length
+        End With
+    End Sub
+
+    Private Sub Settings(ByVal intMATE As Integer)
+        With mobjCommDB.Xml初期設定
+            .XmlMATE = intMATE
+            .Xml発仕分配 = 1
+            .Xml最終仕入Set = 1
+            .Xml履歴実行 = True
+        End With
+        Ins("SIRTZ", "CD,SEQ", 999, 41)
+        Ins("SIRTZ", "CD,SEQ", 888, 7)
+        Ins("BUMON", "KAISYA,CD,MENKUBN", 1, 5, 3)
+    End Sub
+
+    Private Function Stock(ByVal intTenpo As Integer, ByVal lngJAN As Long) As Decimal
+        Return CDec(If(Scalar("SELECT ZKOSU FROM SYOHN WHERE TENPO = :P0 AND CD = :P1", intTenpo, lngJAN), -999D))
+    End Function
+
+    <Fact>
+    Public Sub Register_with_MATE_2_writes_every_part()
+        Settings(2)
+        Ins("SYOHN", "KAISYA,TENPO,CD,NM,ZKOSU", 1, 10, JAN2, "旧名", 1D)
+        Ins("HINBAN", "KAISYA,MAKER,HINBAN,NM", 1, 20, "HB-2", "旧名")
+        Ins("TAGTR", "KAISYA,S_DATE,TENPO,DENPNO,KUBN,SIIRE,DENP,SEQ,GYO,MGYO,KOSU", 1, 20261201, 10, 36, 1, 300, 777, 42, 2, 0, 9D)
+        Ins("HACYU", "KAISYA,S_DATE,TENPO,SIIRE,DENP,GYO", 1, 20261120, 10, 300, 55, 1)
+        Dim l1 = Line(JAN1, 3, 100)
+        l1.intJAN_Flag = 2 : l1.intHINBAN_Flag = 2 : l1.strHINBAN = "HB-1" : l1.intTAG_Flag = 2 : l1.decTAGKOSU = 3
+        l1.intHDenp = 55 : l1.intHSDate = 20261120 : l1.intHTenpo = 10 : l1.intHSiire = 300 : l1.intHGyo = 1
+        l1.intHSIKosu = 3 : l1.intHSIDate = 20261201
+        l1.intNFLAG = 1 : l1.decNNDKIN = 90
+        Dim l2 = Line(JAN2, 2, 150)
+        l2.intJAN_Flag = 1 : l2.intHINBAN_Flag = 1 : l2.strHINBAN = "HB-2" : l2.intTAG_Flag = 1 : l2.decTAGKOSU = 2
+        Slip(1, l1, l2)
+        Dim md As SITZ.Data_D
+        md.intLine = 1 : md.lngJAN = JAN1 : md.intOutTenpo = 11 : md.intKosu = 2
+        Dim mb = Line(JAN3, 1, 50)
+        mb.intLine = 2
+        With mobjSITZ
+            .mudtMD = {Nothing, md}
+            .mintMD_udt_Max = 1
+            .mudtMB = {Nothing, mb}
+            .mintMB_udt_Max = 1
+            Assert.True(.FncSITZ_Insert_Syori())
+            Assert.Equal(42, .mudtKey.intSEQ)
+        End With
+
+        Assert.Equal({"1/0/3", "2/0/2", "2/2/1"}, Rows("SELECT GYO, MKUBN, KOSU FROM SITZM WHERE SEQ = 42 ORDER BY GYO, MKUBN").Cast(Of DataRow).Select(Function(r) $"{r(0)}/{r(1)}/{CInt(r(2))}"))
+        Assert.Equal({1D, 90D}, {CDec(Scalar("SELECT GYO FROM SITZN")), CDec(Scalar("SELECT NNDKIN FROM SITZN"))})
+        Assert.Equal({999D, 600D}, Rows("SELECT GYO, TDKEI FROM SITZT WHERE SEQ = 42")(0).ItemArray.Select(Function(o) CDec(o)))
+        Assert.Equal({8D, 8D}, Nums("SELECT PR_SEQ FROM SIPRM WHERE PR_MODE = 1 AND PR_TYPE = 1"))
+        Assert.Equal({8D}, Nums("SELECT PR_SEQ FROM SIPRT WHERE PR_MODE = 1"))
+        Assert.Equal({3D, 20261201D, JAN1}, Rows("SELECT SIKOSU, SIDATE, JAN FROM HACYU")(0).ItemArray.Select(Function(o) CDec(o)))
+
+        Dim p1 = Rows("SELECT MENKUBN, KINKYU, URITAX, ZKOSU, SIDATE, NM FROM SYOHN WHERE CD = :P0", JAN1)(0)
+        Assert.Equal({3D, 2D, 9D, 3D, 20261201D}, p1.ItemArray.Take(5).Select(Function(o) CDec(o)))
+        Dim p2 = Rows("SELECT ZKOSU, DKIN, NM FROM SYOHN WHERE CD = :P0", JAN2)(0)
+        Assert.Equal({3D, 150D}, {CDec(p2(0)), CDec(p2(1))})
+        Assert.Equal("商品28", CStr(p2(2)))
+        Assert.Equal(2, Rows("SELECT * FROM SSYOHN").Count)
+        Assert.Equal({"HB-1/商品11", "HB-2/商品28"}, Rows("SELECT HINBAN, NM FROM HINBAN ORDER BY HINBAN").Cast(Of DataRow).Select(Function(r) $"{r(0)}/{r(1)}"))
+        Assert.Equal({"1/3", "2/2"}, Rows("SELECT GYO, KOSU FROM TAGTR ORDER BY GYO").Cast(Of DataRow).Select(Function(r) $"{r(0)}/{CInt(r(1))}"))
+        Assert.Equal({"1/42/11/2"}, Rows("SELECT GYO, DENP, OUTTENPO, KOSU FROM BUNPAI").Cast(Of DataRow).Select(Function(r) $"{r(0)}/{r(1)}/{r(2)}/{r(3)}"))
+        Assert.Equal({100D, 150D}, Nums("SELECT DKIN FROM LASTSIIRE ORDER BY JAN"))
+        Assert.Contains("件追加登録しました", LogText())
+    End Sub
+
+    <Fact>
+    Public Sub Register_with_MATE_0_moves_stock_only_with_SNAME_999_25()
+        Settings(0)
+        Ins("SNAME", "KAISYA,MAIN,SUB,VALUE1", 1, 999, 25, 1D)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN1)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN3)
+        Dim l1 = Line(JAN1, 4, 100)
+        l1.intHINBAN_Flag = 2 : l1.strHINBAN = "HB-1" : l1.intTAG_Flag = 2
+        Slip(1, l1)
+        Dim mb = Line(JAN3, 1, 50)
+        mb.intLine = 1
+        mobjSITZ.mudtMB = {Nothing, mb}
+        mobjSITZ.mintMB_udt_Max = 1
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal({4D, 1D}, {Stock(10, JAN1), Stock(10, JAN3)})
+        Assert.Equal(0, Rows("SELECT * FROM TAGTR").Count + Rows("SELECT * FROM HINBAN").Count)
+        Assert.Equal(400D, CDec(Scalar("SELECT KKEI FROM SITZM WHERE MKUBN = 0")))
+    End Sub
+
+    <Fact>
+    Public Sub Register_fails_before_writing_when_the_department_is_missing()
+        Settings(2)
+        Dim l1 = Line(JAN1, 1, 100)
+        l1.intJAN_Flag = 2 : l1.intBUMON = 6
+        Slip(1, l1)
+        Assert.False(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal(0, Rows("SELECT * FROM SITZM").Count + Rows("SELECT * FROM SITZT").Count + Rows("SELECT * FROM SYOHN").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Register_without_commit_leaves_the_transaction_to_the_caller()
+        Settings(2)
+        Slip(1, Line(JAN1, 1, 100))
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori(False))
+        mobjSITZ.mtrnOracle.Rollback()
+        Assert.Equal(0, Rows("SELECT * FROM SITZM").Count + Rows("SELECT * FROM SITZT").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Register_inside_the_callers_transaction()
+        Settings(2)
+        With mobjSITZ
+            .Sub初期設定()
+            .mtrnOracle = mcnn.BeginTransaction()
+            Slip(1, Line(JAN1, 1, 100), Line(JAN2, 2, 100))
+            Assert.True(.FncSITZ_Insert_NonCmmit(77))
+            Slip(11, Line(JAN2, 5, 10))
+            .mudtKey.intSEQ = 78
+            .mudtM(1).intGYO = 3
+            Assert.True(.FncKAKUDOUP_Insert_Syori())
+            .mtrnOracle.Commit()
+        End With
+        Assert.Equal({"77/1", "77/2", "78/3"}, Rows("SELECT SEQ, GYO FROM SITZM ORDER BY SEQ, GYO").Cast(Of DataRow).Select(Function(r) $"{r(0)}/{r(1)}"))
+        Assert.Equal({77D, 78D}, Nums("SELECT SEQ FROM SITZT ORDER BY SEQ"))
+        Assert.Equal(3, Rows("SELECT * FROM SIPRM").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Delete_marks_the_slip_removes_its_parts_and_reverses_stock()
+        Settings(2)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN2)
+        Dim l1 = Line(JAN2, 3, 100)
+        l1.intTAG_Flag = 2 : l1.intNFLAG = 1
+        Dim md As SITZ.Data_D
+        md.intLine = 1 : md.lngJAN = JAN2 : md.intKosu = 1
+        Slip(1, l1, Line(JAN2, 1, 100))
+        mobjSITZ.mudtMD = {Nothing, md}
+        mobjSITZ.mintMD_udt_Max = 1
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal(4D, Stock(10, JAN2))
+
+        Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1}
+        With objSITZ
+            .mudtKey.intSEQ = 42
+            Assert.True(.FncSITZ_DATA_Get())
+            .mintM_udt_Max = .mintM_Raed_Max
+            Assert.True(.FncSITZ_Delete_Syori())
+        End With
+        Assert.Equal({81D, 81D}, Nums("SELECT KUBN FROM SITZM WHERE DELDATE > 0"))
+        Assert.Equal({81D}, Nums("SELECT KUBN FROM SITZT WHERE DELDATE > 0"))
+        Assert.Equal({81D}, Nums("SELECT KUBN FROM SITZN WHERE DELDATE > 0"))
+        Assert.Equal(0, Rows("SELECT * FROM TAGTR").Count + Rows("SELECT * FROM BUNPAI").Count)
+        Assert.Equal(0D, Stock(10, JAN2))
+        Assert.Equal({3D, 3D}, Nums("SELECT PR_TYPE FROM SIPRM WHERE PR_MODE = 3"))
+        Assert.Equal(1, Rows("SELECT * FROM SIPRT WHERE PR_MODE = 3").Count)
+    End Sub
+End Class
