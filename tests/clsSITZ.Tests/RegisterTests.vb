@@ -183,4 +183,68 @@ Public Class RegisterTests
         Assert.Equal({3D, 3D}, Nums("SELECT PR_TYPE FROM SIPRM WHERE PR_MODE = 3"))
         Assert.Equal(1, Rows("SELECT * FROM SIPRT WHERE PR_MODE = 3").Count)
     End Sub
+    <Fact>
+    Public Sub Register_sign_of_KUBN_2_3_4_and_12_is_negative()
+        Settings(0)
+        Ins("SNAME", "KAISYA,MAIN,SUB,VALUE1", 1, 999, 25, 1D)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN1)
+        For Each intKUBN In {1, 2, 3, 4, 12, 11}
+            Slip(intKUBN, Line(JAN1, 2, 100))
+            Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Next
+        Assert.Equal({2D, -2D, -2D, -2D, 2D, -2D}, Nums("SELECT KOSU FROM SITZM ORDER BY KUBN"))
+        Assert.Equal({200D, -200D, -200D, -200D, 200D, -200D}, Nums("SELECT TDKEI FROM SITZT ORDER BY KUBN"))
+        Assert.Equal(-4D, Stock(10, JAN1))
+    End Sub
+
+    <Fact>
+    Public Sub Register_numbers_kept_lines_at_the_end_or_by_their_own_line()
+        Settings(0)
+        For Each intType In {0, 1}
+            Dim l1 = Line(JAN1, 1, 1), l2 = Line(JAN2, 1, 1), l3 = Line(JAN3, 1, 1)
+            l1.intLine = 5 : l2.intLine = 7 : l3.intLine = 9 : l2.intchkDelete = 1
+            Slip(1, l1, l2, l3)
+            mobjSITZ.PintInsert_Gyo_Type = intType
+            Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Next
+        Assert.Equal({"42/1", "42/2", "43/5", "43/9"}, Rows("SELECT SEQ, GYO FROM SITZM ORDER BY SEQ, GYO").Cast(Of DataRow).Select(Function(r) $"{r(0)}/{r(1)}"))
+    End Sub
+
+    <Fact>
+    Public Sub Register_with_the_store_lock_keeps_products_in_store_0_and_stock_in_both()
+        Settings(2)
+        Ins("SNAME", "KAISYA,MAIN,SUB,VALUE1,VALUE2", 1, 999, 40, 1D, 1D)
+        Dim l1 = Line(JAN1, 3, 100)
+        l1.intJAN_Flag = 2
+        Slip(1, l1)
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal({3D, 3D}, {Stock(0, JAN1), Stock(10, JAN1)})
+        Assert.Equal({20261201D, 0D}, Nums("SELECT SIDATE FROM SYOHN ORDER BY TENPO"))
+        Assert.Equal({0D}, Nums("SELECT TENPO FROM SSYOHN"))
+    End Sub
+
+    <Fact>
+    Public Sub Register_moves_no_stock_up_to_the_stocktake_date_or_after_today()
+        Settings(2)
+        Ins("TENPO", "KAISYA,CD,TANA_DATE", 1, 10, 20261201)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN1)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 11, JAN1)
+        Slip(1, Line(JAN1, 3, 100))
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Slip(1, Line(JAN1, 3, 100))
+        SetKey(29991231, 11, 1, 300, 0, 0, 1)
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal({0D, 0D}, {Stock(10, JAN1), Stock(11, JAN1)})
+        Assert.Equal(2, Rows("SELECT * FROM SITZM").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Register_of_a_slip_whose_lines_are_all_deleted_writes_no_total()
+        Settings(2)
+        Dim l1 = Line(JAN1, 3, 100)
+        l1.intchkDelete = 1
+        Slip(1, l1)
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal(0, Rows("SELECT * FROM SITZM").Count + Rows("SELECT * FROM SITZT").Count)
+    End Sub
 End Class
