@@ -40,6 +40,19 @@ Public MustInherit Class mclsTableBase
         Return String.Join(", ", lstSet)
     End Function
 
+    ''' <summary>
+    ''' Sets the cost DKIN, DKINS and the costs of every row of intKaisya and lngJAN in strTable
+    ''' (scheduled stock, transfers, sales): DKEI = KOSU * DKIN, DKEIS = KOSU * DKINS.
+    ''' </summary>
+    Protected Function Fnc原価変更(ByVal strTable As String, ByVal intKaisya As Integer, ByVal lngJAN As Long, ByVal intDate As Integer,
+                                 ByVal intTime As Integer, ByVal decDKIN As Decimal, ByVal decDKINS As Decimal) As Boolean
+        subValues_Clear()
+        Return FncSQL_write_Exec_No("UPDATE " & strTable & " SET DKIN = " & V("DKIN", decDKIN) & ", DKINS = " & V("DKINS", decDKINS) _
+            & ", DKEI = KOSU * " & V("DKEI", decDKIN) & ", DKEIS = KOSU * " & V("DKEIS", decDKINS) _
+            & ", KOSDATE = " & V("KOSDATE", intDate) & ", KOSTIME = " & V("KOSTIME", intTime) _
+            & " WHERE KAISYA = " & V("KAISYA", intKaisya) & " AND JAN = " & V("JAN", lngJAN))
+    End Function
+
     Private Function FncCommand(ByVal strSQL As String) As OracleCommand
         Dim cmd As New OracleCommand(strSQL, mcnnMate)
         cmd.Transaction = mtrnOracle

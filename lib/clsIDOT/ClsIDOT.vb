@@ -1,4 +1,4 @@
-''' <summary>Transfers IDOTM.</summary>
+''' <summary>Cost change of every row of the company and JAN in transfers IDOTM.</summary>
 Public Class ClsIDOT
     Inherits clsCommDB.mclsTableBase
 
@@ -6,6 +6,6 @@ Public Class ClsIDOT
     Public mlngJAN As Long
 
     Public Function Fnc移動_原価変更処理(ByVal intDate As Integer, ByVal intTime As Integer, ByVal decDKIN As Decimal, ByVal decDKINS As Decimal) As Boolean
-        Throw New NotImplementedException()
+        Return Fnc原価変更("IDOTM", mintKaisya, mlngJAN, intDate, intTime, decDKIN, decDKINS)
     End Function
 End Class

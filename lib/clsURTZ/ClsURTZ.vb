@@ -1,4 +1,4 @@
-''' <summary>Sales URTZM.</summary>
+''' <summary>Cost change of every row of the company and JAN in sales URTZM.</summary>
 Public Class ClsURTZ
     Inherits clsCommDB.mclsTableBase
 
@@ -6,6 +6,6 @@ Public Class ClsURTZ
     Public mlngJAN As Long
 
     Public Function Fnc売上_原価変更処理(ByVal intDate As Integer, ByVal intTime As Integer, ByVal decDKIN As Decimal, ByVal decDKINS As Decimal) As Boolean
-        Throw New NotImplementedException()
+        Return Fnc原価変更("URTZM", mintKaisya, mlngJAN, intDate, intTime, decDKIN, decDKINS)
     End Function
 End Class

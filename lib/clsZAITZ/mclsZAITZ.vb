@@ -1,4 +1,4 @@
-''' <summary>Scheduled stock ZAITZM.</summary>
+''' <summary>Cost change of every row of the company and JAN in scheduled stock ZAITZM.</summary>
 Public Class mclsZAITZ
     Inherits clsCommDB.mclsTableBase
 
@@ -6,6 +6,6 @@ Public Class mclsZAITZ
     Public mlngZJAN As Long
 
     Public Function Fnc在庫_原価変更処理(ByVal intDate As Integer, ByVal intTime As Integer, ByVal decDKIN As Decimal, ByVal decDKINS As Decimal) As Boolean
-        Throw New NotImplementedException()
+        Return Fnc原価変更("ZAITZM", mintZKAISYA, mlngZJAN, intDate, intTime, decDKIN, decDKINS)
     End Function
 End Class
