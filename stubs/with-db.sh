@@ -11,7 +11,7 @@ data=${ORACLE_STANDIN_DATA:-/tmp/clssitz-pgdata}
 bin=/usr/lib/postgresql/15/bin
 
 if [ ! -x "$bin/postgres" ]; then
-  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq postgresql-15 >/dev/null
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq postgresql >/dev/null
 fi
 as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
 
@@ -30,4 +30,5 @@ psql_run -d postgres -c "DROP DATABASE IF EXISTS clssitz" -c "CREATE DATABASE cl
 psql_run -d clssitz -f "$here/OracleClient/oracle_compat.sql" -f "$top/src/schema.sql" >/dev/null
 
 export ORACLE_STANDIN_CONNECTION="Host=127.0.0.1;Port=$port;Username=postgres;Database=clssitz"
+echo "ORACLE_STANDIN_CONNECTION=$ORACLE_STANDIN_CONNECTION" >&2
 "$@"

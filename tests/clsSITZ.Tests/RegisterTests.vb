@@ -53,13 +53,14 @@ Public Class RegisterTests
     End Sub
 
     <Fact>
-    Public Sub Register_with_MATE_0_moves_stock_only_with_SNAME_999_25()
+    Public Sub Register_with_MATE_0_moves_stock_only_with_SNAME_999_25_and_cuts_names_to_10_bytes()
         Settings(0)
         Ins("SNAME", "KAISYA,MAIN,SUB,VALUE1", 1, 999, 25, 1D)
         Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN1)
         Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN3)
         Dim l1 = Line(JAN1, 4, 100)
         l1.intHINBAN_Flag = 2 : l1.strHINBAN = "HB-1" : l1.intTAG_Flag = 2
+        l1.strCOLONAME = "aあいうえおか" : l1.strSIZENAME = "あいうえおか"
         Slip(1, l1)
         Dim mb = Line(JAN3, 1, 50)
         mb.intLine = 1
@@ -69,6 +70,7 @@ Public Class RegisterTests
         Assert.Equal({4D, 1D}, {Stock(10, JAN1), Stock(10, JAN3)})
         Assert.Equal(0, Rows("SELECT * FROM TAGTR").Count + Rows("SELECT * FROM HINBAN").Count)
         Assert.Equal(400D, CDec(Scalar("SELECT KKEI FROM SITZM WHERE MKUBN = 0")))
+        Assert.Equal("aあいうえ/あいうえお", String.Join("/", Rows("SELECT COLOR, SSIZE FROM SITZM WHERE MKUBN = 0")(0).ItemArray))
     End Sub
 
     <Fact>
