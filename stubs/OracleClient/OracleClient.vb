@@ -11,6 +11,8 @@ Public Class OracleConnection
     Implements IDisposable
 
     Friend ReadOnly mcnnPg As New NpgsqlConnection
+    ''' <summary>The transaction begun on this connection until its Commit or Rollback.</summary>
+    Friend mtrnOpen As NpgsqlTransaction
 
     Public Sub New()
     End Sub
@@ -44,7 +46,8 @@ Public Class OracleConnection
 
     ''' <summary>Every statement on this connection runs inside it until Commit or Rollback.</summary>
     Public Function BeginTransaction() As OracleTransaction
-        Return New OracleTransaction(mcnnPg.BeginTransaction())
+        mtrnOpen = mcnnPg.BeginTransaction()
+        Return New OracleTransaction(Me, mtrnOpen)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -53,18 +56,22 @@ Public Class OracleConnection
 End Class
 
 Public Class OracleTransaction
+    Private ReadOnly mcnn As OracleConnection
     Private ReadOnly mtrnPg As NpgsqlTransaction
 
-    Friend Sub New(ByVal trnPg As NpgsqlTransaction)
+    Friend Sub New(ByVal cnn As OracleConnection, ByVal trnPg As NpgsqlTransaction)
+        mcnn = cnn
         mtrnPg = trnPg
     End Sub
 
     Public Sub Commit()
         mtrnPg.Commit()
+        mcnn.mtrnOpen = Nothing
     End Sub
 
     Public Sub Rollback()
         mtrnPg.Rollback()
+        mcnn.mtrnOpen = Nothing
     End Sub
 End Class
 
@@ -105,18 +112,40 @@ Public Class OracleCommand
     End Sub
 
     Public Function ExecuteNonQuery() As Integer
-        Using cmd As NpgsqlCommand = MakeCommand()
-            Return cmd.ExecuteNonQuery()
-        End Using
+        Return Run(Function(cmd) cmd.ExecuteNonQuery())
+    End Function
+
+    Public Function ExecuteReader() As OracleDataReader
+        Return Run(AddressOf ReadAll)
+    End Function
+
+    ''' <summary>
+    ''' Runs the statement. Inside a transaction, a statement that fails undoes only itself and the
+    ''' transaction goes on, as in Oracle; PostgreSQL would abort the whole transaction.
+    ''' </summary>
+    Private Function Run(Of T)(ByVal fncRun As Func(Of NpgsqlCommand, T)) As T
+        Dim trn As NpgsqlTransaction = Connection.mtrnOpen
+        If trn IsNot Nothing Then trn.Save("ORACLE_STATEMENT")
+        Try
+            Dim objResult As T
+            Using cmd As NpgsqlCommand = MakeCommand()
+                objResult = fncRun(cmd)
+            End Using
+            If trn IsNot Nothing Then trn.Release("ORACLE_STATEMENT")
+            Return objResult
+        Catch When trn IsNot Nothing
+            trn.Rollback("ORACLE_STATEMENT")
+            Throw
+        End Try
     End Function
 
     ''' <summary>
     ''' Reads the rows whole, so that several readers can stay open on one connection, as Oracle
     ''' allows. Column names come back upper case, as Oracle gives unquoted names.
     ''' </summary>
-    Public Function ExecuteReader() As OracleDataReader
+    Private Function ReadAll(ByVal cmd As NpgsqlCommand) As OracleDataReader
         Dim dtb As New DataTable
-        Using cmd As NpgsqlCommand = MakeCommand(), rdr As NpgsqlDataReader = cmd.ExecuteReader()
+        Using rdr As NpgsqlDataReader = cmd.ExecuteReader()
             For i As Integer = 0 To rdr.FieldCount - 1
                 Dim strName As String = rdr.GetName(i).ToUpperInvariant()
                 If dtb.Columns.Contains(strName) Then strName &= i.ToString()
@@ -134,7 +163,10 @@ Public Class OracleCommand
     Private Function MakeCommand() As NpgsqlCommand
         Dim cmd As New NpgsqlCommand(OracleSql.ToPostgres(CommandText), Connection.mcnnPg)
         For Each prm As OracleParameter In Parameters
-            cmd.Parameters.AddWithValue(prm.ParameterName.TrimStart(":"c), If(prm.Value, DBNull.Value))
+            ' As in Oracle, an empty string is NULL.
+            Dim objValue As Object = If(prm.Value, DBNull.Value)
+            If TypeOf objValue Is String AndAlso CStr(objValue) = "" Then objValue = DBNull.Value
+            cmd.Parameters.AddWithValue(prm.ParameterName.TrimStart(":"c), objValue)
         Next
         Return cmd
     End Function
@@ -273,20 +305,28 @@ Friend Module OracleSql
     Private ReadOnly rgxAliasNeeded As New Regex("^\s*($|\)|,|(WHERE|GROUP|ORDER|HAVING|UNION|LIMIT)\b)", RegexOptions.IgnoreCase)
 
     Friend Function ToPostgres(ByVal strSQL As String) As String
-        ' Outside quoted text: a full-width space is a blank, and :NAME binds a parameter.
+        ' Outside quoted text: a full-width space is a blank, :NAME binds a parameter, and the
+        ' empty literal '' is NULL, as in Oracle. Inside quoted text '' is a quote.
         Dim sb As New StringBuilder(strSQL.Length + 16)
-        Dim blnQuoted As Boolean = False
-        For i As Integer = 0 To strSQL.Length - 1
+        Dim i As Integer = 0
+        While i < strSQL.Length
             Dim c As Char = strSQL(i)
             If c = "'"c Then
-                blnQuoted = Not blnQuoted
-            ElseIf Not blnQuoted AndAlso c = ChrW(&H3000) Then
+                Dim intEnd As Integer = i + 1
+                While intEnd < strSQL.Length - 1 AndAlso (strSQL(intEnd) <> "'"c OrElse strSQL(intEnd + 1) = "'"c)
+                    intEnd += If(strSQL(intEnd) = "'"c, 2, 1)
+                End While
+                sb.Append(If(intEnd = i + 1, "NULL", strSQL.Substring(i, Math.Min(intEnd, strSQL.Length - 1) - i + 1)))
+                i = intEnd + 1
+                Continue While
+            ElseIf c = ChrW(&H3000) Then
                 c = " "c
-            ElseIf Not blnQuoted AndAlso c = ":"c AndAlso i + 1 < strSQL.Length AndAlso Char.IsLetter(strSQL(i + 1)) Then
+            ElseIf c = ":"c AndAlso i + 1 < strSQL.Length AndAlso Char.IsLetter(strSQL(i + 1)) Then
                 c = "@"c
             End If
             sb.Append(c)
-        Next
+            i += 1
+        End While
         Dim strPg As String = sb.ToString()
 
         ' ROWNUM = 1 keeps the first row only.

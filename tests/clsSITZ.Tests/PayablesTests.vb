@@ -92,6 +92,6 @@ Public Class PayablesTests
         End With
         Dim row = Rows("SELECT GYO, ZAN, TDKEI, TKKEI, MEMO, SEQ FROM SITZT WHERE S_DATE = 20261231")(0)
         Assert.Equal({1D, 900D, 100D, 100D, 0D}, {CDec(row("GYO")), CDec(row("ZAN")), CDec(row("TDKEI")), CDec(row("TKKEI")), CDec(row("SEQ"))})
-        Assert.Equal("", CStr(row("MEMO")))
+        Assert.Equal(DBNull.Value, row("MEMO"))
     End Sub
 End Class
