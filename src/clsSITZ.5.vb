@@ -417,6 +417,8 @@ Partial Public Class ClsSITZ
 
         If Me.fncSQL_Read_Exec = True Then
 
+            ' The rows are stored with the slip's sign; the _Old values are kept without it.
+            Call subSign_Check()
             Do Until Me.mdrdMate.Read() = False
 
                 Me.mintMBD_udt_Max = Me.mintMBD_udt_Max + 1
@@ -425,9 +427,9 @@ Partial Public Class ClsSITZ
                 With Me.mudtMBD(Me.mintMBD_udt_Max)
 
                     .lngJan_Old = CLng(mdrdMate("JAN"))        'JAN
-                    .decZKOSU_Old = CDec(mdrdMate("KOSU"))     '個数 
-                    .decZDKEI_Old = CDec(mdrdMate("DKEI"))     '定計(発注)
-                    .decZUKEI_Old = CDec(mdrdMate("UKEI"))     '売計(入荷・仕入)
+                    .decZKOSU_Old = CDec(mdrdMate("KOSU")) * mintSign     '個数 
+                    .decZDKEI_Old = CDec(mdrdMate("DKEI")) * mintSign     '定計(発注)
+                    .decZUKEI_Old = CDec(mdrdMate("UKEI")) * mintSign     '売計(入荷・仕入)
 
                 End With
 

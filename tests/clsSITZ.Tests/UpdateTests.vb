@@ -52,6 +52,38 @@ Public Class UpdateTests
         Assert.Equal(0D, Stock(10, JAN1))
     End Sub
 
+    <Fact>
+    Public Sub Change_and_delete_of_a_return_slip_put_its_loose_rows_stock_back()
+        Settings(2)
+        Ins("SNAME", "KAISYA,MAIN,SUB,VALUE1", 1, 999, 25, 1D)
+        Ins("SYOHN", "KAISYA,TENPO,CD", 1, 10, JAN1)
+        Ins("SYOHN", "KAISYA,TENPO,CD,ZKOSU", 1, 10, JAN2, 30D)
+        Dim mb = Line(JAN2, 6, 100)
+        mb.intLine = 1 : mb.intBGYO = 1
+        Slip(2, Line(JAN1, 3, 100))
+        mobjSITZ.mudtMB = {Nothing, mb}
+        mobjSITZ.mintMB_udt_Max = 1
+        Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
+        Assert.Equal(24D, Stock(10, JAN2))
+        For Each decKOSU In {4D, -1D}
+            Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1}
+            objSITZ.mudtKey.intSEQ = 42
+            Assert.True(objSITZ.FncSITZ_DATA_Get())
+            objSITZ.mintM_udt_Max = objSITZ.mintM_Raed_Max
+            If decKOSU > 0 Then
+                mb = Line(JAN2, decKOSU, 100)
+                mb.intLine = 1 : mb.intBGYO = 1
+                objSITZ.mudtMB = {Nothing, mb}
+                objSITZ.mintMB_udt_Max = 1
+                Assert.True(objSITZ.FncSITZ_Update_Syori())
+                Assert.Equal(26D, Stock(10, JAN2))
+            Else
+                Assert.True(objSITZ.FncSITZ_Delete_Syori())
+                Assert.Equal(30D, Stock(10, JAN2))
+            End If
+        Next
+    End Sub
+
     Private Sub CostData()
         Ins("SYOHN", "KAISYA,TENPO,CD", 1, 11, JAN1)
         For Each strTable In {"ZAITZM", "IDOTM", "URTZM"}
