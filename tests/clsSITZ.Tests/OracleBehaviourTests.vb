@@ -1,5 +1,3 @@
-Imports SITZ = clsSITZ.ClsSITZ
-
 ''' <summary>What the class relies on Oracle to do, as a caller meets it.</summary>
 Public Class OracleBehaviourTests
     Inherits SlipTest
@@ -26,9 +24,6 @@ Public Class OracleBehaviourTests
         Slip(1, Line(JAN1, 1, 100))
         mobjSITZ.mudtM(1).strHINBAN = ""
         Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
-        Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1}
-        objSITZ.mudtKey.intSEQ = 42
-        Assert.True(objSITZ.FncSITZ_DATA_Get())
-        Assert.Equal("0", objSITZ.mudtM(1).strHINBAN)
+        Assert.Equal("0", ReadBack().mudtM(1).strHINBAN)
     End Sub
 End Class

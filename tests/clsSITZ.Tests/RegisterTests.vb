@@ -125,13 +125,7 @@ Public Class RegisterTests
         Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
         Assert.Equal(4D, Stock(10, JAN2))
 
-        Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1}
-        With objSITZ
-            .mudtKey.intSEQ = 42
-            Assert.True(.FncSITZ_DATA_Get())
-            .mintM_udt_Max = .mintM_Raed_Max
-            Assert.True(.FncSITZ_Delete_Syori())
-        End With
+        Assert.True(ReadBack().FncSITZ_Delete_Syori())
         Assert.Equal({81D, 81D}, Nums("SELECT KUBN FROM SITZM WHERE DELDATE > 0"))
         Assert.Equal({81D}, Nums("SELECT KUBN FROM SITZT WHERE DELDATE > 0"))
         Assert.Equal({81D}, Nums("SELECT KUBN FROM SITZN WHERE DELDATE > 0"))

@@ -45,6 +45,15 @@ Public MustInherit Class SlipTest
         Ins("BUMON", "KAISYA,CD,MENKUBN", 1, 5, 3)
     End Sub
 
+    ''' <summary>A second object that reads slip SEQ 42 back, as a caller does before a change or a delete.</summary>
+    Protected Function ReadBack() As SITZ
+        Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1, .mstrPGMID = "CHANGE"}
+        objSITZ.mudtKey.intSEQ = 42
+        Assert.True(objSITZ.FncSITZ_DATA_Get())
+        objSITZ.mintM_udt_Max = objSITZ.mintM_Raed_Max
+        Return objSITZ
+    End Function
+
     Protected Function Stock(ByVal intTenpo As Integer, ByVal lngJAN As Long) As Decimal
         Return CDec(If(Scalar("SELECT ZKOSU FROM SYOHN WHERE TENPO = :P0 AND CD = :P1", intTenpo, lngJAN), -999D))
     End Function

@@ -12,11 +12,7 @@ Public Class UpdateTests
         Next
         Slip(1, udtLines)
         Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
-        Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1, .mstrPGMID = "CHANGE"}
-        objSITZ.mudtKey.intSEQ = 42
-        Assert.True(objSITZ.FncSITZ_DATA_Get())
-        objSITZ.mintM_udt_Max = objSITZ.mintM_Raed_Max
-        Return objSITZ
+        Return ReadBack()
     End Function
 
     <Fact>
@@ -65,23 +61,15 @@ Public Class UpdateTests
         mobjSITZ.mintMB_udt_Max = 1
         Assert.True(mobjSITZ.FncSITZ_Insert_Syori())
         Assert.Equal(24D, Stock(10, JAN2))
-        For Each decKOSU In {4D, -1D}
-            Dim objSITZ As New SITZ With {.mcnnMate = mcnn, .mobjcommDB = mobjCommDB, .mintKaisya = 1}
-            objSITZ.mudtKey.intSEQ = 42
-            Assert.True(objSITZ.FncSITZ_DATA_Get())
-            objSITZ.mintM_udt_Max = objSITZ.mintM_Raed_Max
-            If decKOSU > 0 Then
-                mb = Line(JAN2, decKOSU, 100)
-                mb.intLine = 1 : mb.intBGYO = 1
-                objSITZ.mudtMB = {Nothing, mb}
-                objSITZ.mintMB_udt_Max = 1
-                Assert.True(objSITZ.FncSITZ_Update_Syori())
-                Assert.Equal(26D, Stock(10, JAN2))
-            Else
-                Assert.True(objSITZ.FncSITZ_Delete_Syori())
-                Assert.Equal(30D, Stock(10, JAN2))
-            End If
-        Next
+        Dim objSITZ = ReadBack()
+        mb = Line(JAN2, 4, 100)
+        mb.intLine = 1 : mb.intBGYO = 1
+        objSITZ.mudtMB = {Nothing, mb}
+        objSITZ.mintMB_udt_Max = 1
+        Assert.True(objSITZ.FncSITZ_Update_Syori())
+        Assert.Equal(26D, Stock(10, JAN2))
+        Assert.True(ReadBack().FncSITZ_Delete_Syori())
+        Assert.Equal(30D, Stock(10, JAN2))
     End Sub
 
     Private Sub CostData()
