@@ -15,7 +15,13 @@ if [ ! -x "$bin/postgres" ]; then
 fi
 as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
 
-if ! as_pg "$bin/pg_ctl" -D "$data" status >/dev/null 2>&1; then
+if ! "$bin/pg_isready" -q -h 127.0.0.1 -p "$port"; then
+  # A server whose machine stopped under it leaves its lock files behind; their pid may since be
+  # another process's, which would pass for the server. Only a live postgres keeps its lock.
+  for lock in "$data/postmaster.pid" "/tmp/.s.PGSQL.$port.lock"; do
+    pid=$(head -n 1 "$lock" 2>/dev/null || true)
+    if [ -n "$pid" ] && [ "$(cat "/proc/$pid/comm" 2>/dev/null)" != postgres ]; then rm -f "$lock"; fi
+  done
   if [ ! -f "$data/PG_VERSION" ]; then
     mkdir -p "$data"
     [ "$(id -u)" = 0 ] && chown postgres "$data"
