@@ -174,7 +174,7 @@ Partial Public Class ClsSITZ
             FncSITZT_Data_Get = False
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
     End Function
 
     ''' <summary>

@@ -765,6 +765,7 @@ Partial Public Class ClsSITZ
             End With
 
             mdrdMate = mcmdMate.ExecuteReader()
+            mdrdMate.Close()
 
             FncTAGTR_CM_Check = True
         Catch oExcept As Exception

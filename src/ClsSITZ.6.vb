@@ -85,7 +85,7 @@ Partial Public Class ClsSITZ
             FncSITZ_Check_SEQ_SDATE = -1
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
         Exit Function
 
@@ -153,7 +153,7 @@ Partial Public Class ClsSITZ
             FncSITZ_SEQ_Get_SDATE = False
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
         Exit Function
 
@@ -274,7 +274,7 @@ Partial Public Class ClsSITZ
             r = False
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
         Fnc残高取得 = r
 
@@ -547,7 +547,7 @@ Partial Public Class ClsSITZ
             wexBln = False
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
         fncFIND = wexBln
 
     End Function

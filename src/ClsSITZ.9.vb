@@ -132,6 +132,7 @@ Partial Public Class ClsSITZ
             ' default, so three rows give an upper bound of 3 with mudtM(1)..mudtM(3) filled.
             mintMax = 0
             ReDim mudtM(-1)
+            FncSITZM_Data_Get = True
 
             Do Until mdrdMate.Read = False
 
@@ -230,7 +231,7 @@ Partial Public Class ClsSITZ
                         .intNFLAG = mdrdMate.Item("NFLAG")
                         If .intNFLAG = 1 Then
                             '単価対応値引データ取得
-                            FncSITZM_Data_Get = FncSITZN_Data_Get(mudtM(mintMax))
+                            If FncSITZN_Data_Get(mudtM(mintMax)) = False Then FncSITZM_Data_Get = False
                         End If
                     End If
 
@@ -245,13 +246,12 @@ Partial Public Class ClsSITZ
             Loop
 
             '---------------------------------------
-            FncSITZM_Data_Get = True
         Else
             FncSITZM_Data_Get = False
         End If
 
         ' The reader is closed after both the success and the failure branch.
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
     End Function
 
@@ -313,7 +313,7 @@ Partial Public Class ClsSITZ
 
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
     End Function
 

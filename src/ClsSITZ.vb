@@ -259,6 +259,7 @@ Partial Public Class ClsSITZ
                 .Connection = mcnnMate
             End With
             mdrdMate = mcmdMate.ExecuteReader()
+            mdrdMate.Close()
             Fnc単価対応値引_Check = True
         Catch ex As Exception
         End Try
@@ -280,6 +281,7 @@ Partial Public Class ClsSITZ
                 .Connection = mcnnMate
             End With
             mdrdMate = mcmdMate.ExecuteReader()
+            mdrdMate.Close()
             Fnc為替_Check = True
         Catch ex As Exception
         End Try
@@ -587,7 +589,7 @@ Partial Public Class ClsSITZ
         Else
             FncSITZN_Data_Get = False
         End If
-        ndrdMate.Close()
+        If Not ndrdMate Is Nothing Then ndrdMate.Close()
     End Function
 
     Private Const C_PGMID_M As String = "clsSITZM"       '　2016/05/23

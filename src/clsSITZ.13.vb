@@ -355,9 +355,8 @@ Partial Public Class ClsSITZ
     '//****************************************************
     Public Sub subSITZT_Work_clear()
 
-        ' Not reset here: mudtKey.intKAISYA, intCYOUAI, mudtT.intGYO, lngTANTO, decTESURYO, the
-        ' exchange fields and mudtMD. These keep their previous values for the next slip. In
-        ' particular, decTESURYO is written to history without being cleared.
+        ' Not reset here: mudtKey.intKAISYA, intCYOUAI, mudtT.intGYO, lngTANTO, the exchange
+        ' fields and mudtMD. These keep their previous values for the next slip.
         mudtKey.intS_DATE = 0
         mudtKey.intTENPO = 0
         mudtKey.intKUBN = 0
@@ -385,6 +384,7 @@ Partial Public Class ClsSITZ
         mudtT.decSKEI = 0
         mudtT.lngTEGATA = 0
         mudtT.intTEDATE = 0
+        mudtT.decTESURYO = 0
         mudtT.lngZAN = 0
         mudtT.strMEMO = ""
         mudtT.intDENPR = 0

@@ -492,7 +492,7 @@ Partial Public Class ClsSITZ
                     If fncSQL_Read_Exec() AndAlso mdrdMate.Read() Then
                         mudtM(intLine).intMENKUBN = mdrdMate!MENKUBN
                     Else
-                        mdrdMate.Close()
+                        If Not mdrdMate Is Nothing Then mdrdMate.Close()
                         Return False
                     End If
                     mdrdMate.Close()

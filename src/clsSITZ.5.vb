@@ -74,7 +74,7 @@ Partial Public Class ClsSITZ
             blnRet = False
         End Try
         ' The reader is closed after both the success path and the error path.
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
         Return blnRet
     End Function
 
@@ -435,7 +435,7 @@ Partial Public Class ClsSITZ
 
             Loop
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
     End Sub
 
@@ -543,7 +543,7 @@ Partial Public Class ClsSITZ
         Else
             intRet = -1
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
         Return intRet
     End Function
 
@@ -592,7 +592,7 @@ Partial Public Class ClsSITZ
         Else
             intRet = -1
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
         Return intRet
     End Function
 
@@ -639,7 +639,7 @@ Partial Public Class ClsSITZ
         Else
             blnRet = False
         End If
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
         Return blnRet
     End Function

@@ -428,7 +428,7 @@ Partial Public Class ClsSITZ
             blnReturn = False
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
         Return blnReturn
     End Function
@@ -513,7 +513,7 @@ Partial Public Class ClsSITZ
             blnReturn = False
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
         ' fnc支払伝票_Update uses this count to tell loaded lines from new ones, so it must be set
         ' after every load.
@@ -558,7 +558,7 @@ Partial Public Class ClsSITZ
 
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
     End Function
 
@@ -614,7 +614,7 @@ Partial Public Class ClsSITZ
 
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
     End Function
 
@@ -663,7 +663,7 @@ Partial Public Class ClsSITZ
 
         End If
 
-        mdrdMate.Close()
+        If Not mdrdMate Is Nothing Then mdrdMate.Close()
 
     End Function
 

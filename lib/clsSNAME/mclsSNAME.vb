@@ -18,7 +18,8 @@ Public Class mclsSNAME
         Dim rdr As OracleDataReader = FncSQL_Read("SELECT NVL(VALUE1, 0) AS VALUE1, NVL(VALUE2, 0) AS VALUE2 FROM SNAME" _
             & " WHERE KAISYA = " & V("KAISYA", mudtSNAME(0).mintKAISYA) _
             & " AND MAIN = " & V("MAIN", mudtSNAME(0).mintMAIN) & " AND SUB = " & V("SUB", mudtSNAME(0).mlngSUB))
-        If rdr Is Nothing OrElse Not rdr.Read() Then Return False
+        If rdr Is Nothing Then Return False
+        If Not rdr.Read() Then rdr.Close() : Return False
         mudtSNAME(0).mdecVALUE1 = CDec(rdr("VALUE1"))
         mudtSNAME(0).mdecVALUE2 = CDec(rdr("VALUE2"))
         rdr.Close()

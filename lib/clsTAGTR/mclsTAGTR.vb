@@ -88,7 +88,9 @@ Public Class mclsTAGTR
     ''' <summary>Probes TAGTR for the CM1 column and remembers whether it is there.</summary>
     Public Sub SubTAGTR_CMTEIKA_Check()
         subValues_Clear()
-        mblnCM = FncSQL_Read("SELECT CM1 FROM TAGTR WHERE ROWNUM = 1") IsNot Nothing
+        Dim rdr As OracleDataReader = FncSQL_Read("SELECT CM1 FROM TAGTR WHERE ROWNUM = 1")
+        mblnCM = rdr IsNot Nothing
+        If mblnCM Then rdr.Close()
     End Sub
 
     ''' <summary>Deletes the row of the record keys.</summary>

@@ -15,7 +15,8 @@ Public Class mclsTENPO
         subValues_Clear()
         Dim rdr As OracleDataReader = FncSQL_Read("SELECT NVL(TANA_DATE, 0) AS TANA_DATE FROM TENPO" _
             & " WHERE KAISYA = " & V("KAISYA", mudtTENPO(0).mintKAISYA) & " AND CD = " & V("CD", mudtTENPO(0).mintCD))
-        If rdr Is Nothing OrElse Not rdr.Read() Then Return False
+        If rdr Is Nothing Then Return False
+        If Not rdr.Read() Then rdr.Close() : Return False
         mudtTENPO(0).mintTANA_DATE = CInt(rdr("TANA_DATE"))
         rdr.Close()
         Return True

@@ -84,14 +84,15 @@ Public Class PayablesTests
             SetKey(20261101, 11, 0, 301, 9, 20261101, 9)
             .mudtT.decTDKEI = 123
             .mudtT.strMEMO = "old"
+            .mudtT.decTESURYO = 50
             .subSITZT_Work_clear()
             SetKey(20261231, 10, 0, 300, 0, 0, 0)
             .mudtT.lngZAN = 900
             .mudtT.decTDKEI = 100
             Assert.True(.Fnc買掛繰越(1))
         End With
-        Dim row = Rows("SELECT GYO, ZAN, TDKEI, TKKEI, MEMO, SEQ FROM SITZT WHERE S_DATE = 20261231")(0)
-        Assert.Equal({1D, 900D, 100D, 100D, 0D}, {CDec(row("GYO")), CDec(row("ZAN")), CDec(row("TDKEI")), CDec(row("TKKEI")), CDec(row("SEQ"))})
+        Dim row = Rows("SELECT GYO, ZAN, TDKEI, TKKEI, SEQ, TESURYO, MEMO FROM SITZT WHERE S_DATE = 20261231")(0)
+        Assert.Equal({1D, 900D, 100D, 100D, 0D, 0D}, {CDec(row("GYO")), CDec(row("ZAN")), CDec(row("TDKEI")), CDec(row("TKKEI")), CDec(row("SEQ")), CDec(row("TESURYO"))})
         Assert.Equal(DBNull.Value, row("MEMO"))
     End Sub
 End Class

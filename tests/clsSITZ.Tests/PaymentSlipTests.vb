@@ -73,4 +73,10 @@ Public Class PaymentSlipTests
         Assert.Contains("SELECT NOSUCH FROM SNAME", LogText())
         Assert.Contains("UPDATE NOSUCH SET A = 1", LogText())
     End Sub
+
+    <Fact>
+    Public Sub A_read_that_fails_before_any_other_returns_False()
+        mcnn.Close()
+        Assert.False(mobjSITZ.fnc支払伝票Last_Gyo_Get())
+    End Sub
 End Class

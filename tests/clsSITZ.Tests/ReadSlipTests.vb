@@ -28,4 +28,15 @@ Public Class ReadSlipTests
             Assert.Equal({1D, 45D, 10D}, {.mudtM(2).decNKOSU, .mudtM(2).decNNDKIN, .mudtM(2).decNRITU})
         End With
     End Sub
+
+    <Fact>
+    Public Sub DataGet_fails_when_the_SITZN_values_of_a_line_cannot_be_read()
+        Ins("SITZT", KEY & "GYO", 1, 20261201, 10, 1, 300, 5, 20261130, 777, 999)
+        Ins("SITZM", KEY & "GYO,MGYO,JAN,NFLAG", 1, 20261201, 10, 1, 300, 5, 20261130, 777, 1, 1, 4900000000011L, 1)
+        Dim trn = mcnn.BeginTransaction()
+        Exec("ALTER TABLE SITZN RENAME COLUMN NRITUU TO NRITUU_OLD")
+        mobjSITZ.mudtKey.intSEQ = 5
+        Assert.False(mobjSITZ.FncSITZ_DATA_Get())
+        trn.Rollback()
+    End Sub
 End Class
