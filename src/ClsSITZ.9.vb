@@ -132,7 +132,6 @@ Partial Public Class ClsSITZ
             ' default, so three rows give an upper bound of 3 with mudtM(1)..mudtM(3) filled.
             mintMax = 0
             ReDim mudtM(-1)
-            FncSITZM_Data_Get = True
 
             Do Until mdrdMate.Read = False
 
