@@ -47,16 +47,16 @@ Partial Public Class ClsSITZ
         mstrSQL &= " ,NVL(TENPO  , 0 )  AS TENPO "
         mstrSQL &= " ,MAX(NVL(S_DATE , 0 )) AS SDATE "
         mstrSQL &= " FROM SITZT "
-        mstrSQL &= " WHERE KAISYA  = " & CStr(mintKaisya)
+        mstrSQL &= " WHERE KAISYA  = " & mintKaisya
         mstrSQL &= "   AND DELDATE = 0 "
-        mstrSQL &= " 　AND TENPO BETWEEN " & CStr(intTenpo_S) & " AND " & CStr(intTenpo_E)
-        mstrSQL &= " 　AND SIIRE BETWEEN " & CStr(intSiire_S) & " AND " & CStr(intSiire_E)
+        mstrSQL &= " 　AND TENPO BETWEEN " & intTenpo_S & " AND " & intTenpo_E
+        mstrSQL &= " 　AND SIIRE BETWEEN " & intSiire_S & " AND " & intSiire_E
         mstrSQL &= "   AND KUBN = 0 "
         mstrSQL &= " GROUP BY SIIRE , TENPO "
         ' Keeps only store and supplier pairs whose latest receipt date is before intDate. With
         ' S_DATE values 100 and 250 and intDate 200, the maximum is 250, so the pair is dropped. A
         ' null S_DATE counts as 0.
-        mstrSQL &= " HAVING MAX(NVL(S_DATE , 0 )) < " & CStr(intDate)
+        mstrSQL &= " HAVING MAX(NVL(S_DATE , 0 )) < " & intDate
 
         ' The table is cleared before loading, so rows from an earlier call never mix in. After a
         ' failed read it stays empty.
@@ -90,10 +90,10 @@ Partial Public Class ClsSITZ
         mstrSQL &= "DELETE  FROM  SITZM A "
         mstrSQL &= " WHERE EXISTS "
         mstrSQL &= "(  SELECT * FROM KAURKAN Y "
-        mstrSQL &= " WHERE Y.KAISYA = " & CStr(mintKaisya)
-        mstrSQL &= "   AND Y.TENPO  = " & CStr(intTENPO)
-        mstrSQL &= "   AND Y.TNMTNO = " & CStr(intTNMNO)
-        mstrSQL &= "   AND A.KAISYA = " & CStr(mintKaisya)
+        mstrSQL &= " WHERE Y.KAISYA = " & mintKaisya
+        mstrSQL &= "   AND Y.TENPO  = " & intTENPO
+        mstrSQL &= "   AND Y.TNMTNO = " & intTNMNO
+        mstrSQL &= "   AND A.KAISYA = " & mintKaisya
         mstrSQL &= "   AND A.DELDATE = 1109 "
         mstrSQL &= "   AND A.ITAK = 2 "
         mstrSQL &= "   AND Y.TTENPO  = A.TENPO "
@@ -116,10 +116,10 @@ Partial Public Class ClsSITZ
         mstrSQL &= "DELETE  FROM  SITZT A "
         mstrSQL &= " WHERE EXISTS "
         mstrSQL &= "(  SELECT * FROM KAURKAN Y "
-        mstrSQL &= " WHERE Y.KAISYA = " & CStr(mintKaisya)
-        mstrSQL &= "   AND Y.TENPO  = " & CStr(intTENPO)
-        mstrSQL &= "   AND Y.TNMTNO = " & CStr(intTNMNO)
-        mstrSQL &= "   AND A.KAISYA = " & CStr(mintKaisya)
+        mstrSQL &= " WHERE Y.KAISYA = " & mintKaisya
+        mstrSQL &= "   AND Y.TENPO  = " & intTENPO
+        mstrSQL &= "   AND Y.TNMTNO = " & intTNMNO
+        mstrSQL &= "   AND A.KAISYA = " & mintKaisya
         mstrSQL &= "   AND A.DELDATE = 1109 "
         mstrSQL &= "   AND A.ITAK = 2 "
         mstrSQL &= "   AND Y.TTENPO  = A.TENPO "
@@ -179,12 +179,12 @@ Partial Public Class ClsSITZ
         If blnRet = True Then
             Me.mobjcommDB.psbログ出力("clsSITZ ," & _
                                        "仕入登録で仕入伝票を " & _
-                                       " ,仕入伝票連番 : " & CStr(mudtKey.intSEQ) & _
-                                       " ,仕入伝票番号 : " & CStr(mudtKey.intDENP) & _
+                                       " ,仕入伝票連番 : " & mudtKey.intSEQ & _
+                                       " ,仕入伝票番号 : " & mudtKey.intDENP & _
                                        " ,仕入日付 : " & Format(mudtKey.intS_DATE, "0000/00/00") & _
-                                       " ,仕入店舗 : " & CStr(mudtKey.intTENPO) & _
+                                       " ,仕入店舗 : " & mudtKey.intTENPO & _
                                        " ,担当者 : " & Format(mlngTANTO, "#############0") & " ," & _
-                                         CStr(mintIns_Co) & " 件追加登録しました。")
+                                         mintIns_Co & " 件追加登録しました。")
         End If
 
         Return blnRet
@@ -199,14 +199,14 @@ Partial Public Class ClsSITZ
         If Item.intHDenp <> 0 Then
             mstrSQL = ""
             mstrSQL &= "UPDATE HACYU SET "
-            mstrSQL &= "  SIKOSU    = " & CStr(Item.intHSIKosu)
+            mstrSQL &= "  SIKOSU    = " & Item.intHSIKosu
             ' A zero receipt date or receipt number leaves the stored value unchanged instead of
             ' overwriting it with 0.
             If Item.intHSIDate <> 0 Then
-                mstrSQL &= " ,SIDATE    = " & CStr(Item.intHSIDate)
+                mstrSQL &= " ,SIDATE    = " & Item.intHSIDate
             End If
             If Item.intHSIDenp <> 0 Then
-                mstrSQL &= " ,SIDENP    = " & CStr(Item.intHSIDenp)
+                mstrSQL &= " ,SIDENP    = " & Item.intHSIDenp
             End If
             ' NDATE is rewritten only when mintNDATE_Set is 1. JAN is rewritten only when mintMate
             ' is 2 and the line carries a positive JAN.
@@ -216,19 +216,19 @@ Partial Public Class ClsSITZ
             If mintMate = 2 And Item.lngJAN > 0 Then
                 mstrSQL &= " ,JAN = " & Item.lngJAN
             End If
-            mstrSQL &= " ,SIENDDATE = " & CStr(Item.intHSIENDDate)
+            mstrSQL &= " ,SIENDDATE = " & Item.intHSIENDDate
             ' Today is stored as an integer in yyyyMMdd form. The time uses HHmmss, so 09:30:05
             ' becomes 93005.
             mstrSQL &= " ,HENDATE   = " & CInt(Format(Now, "yyyyMMdd"))
             mstrSQL &= " ,KOSDATE   = " & CInt(Format(Now, "yyyyMMdd"))
             mstrSQL &= " ,KOSTIME   = " & CInt(Format(Now, "HHmmss"))
             mstrSQL &= " WHERE "
-            mstrSQL &= "       KAISYA = " & CStr(mintKaisya)
-            mstrSQL &= "   AND S_DATE = " & CStr(Item.intHSDate)
-            mstrSQL &= "   AND TENPO  = " & CStr(Item.intHTenpo)
-            mstrSQL &= "   AND SIIRE  = " & CStr(Item.intHSiire)
-            mstrSQL &= "   AND DENP   = " & CStr(Item.intHDenp)
-            mstrSQL &= "   AND GYO    = " & CStr(Item.intHGyo)
+            mstrSQL &= "       KAISYA = " & mintKaisya
+            mstrSQL &= "   AND S_DATE = " & Item.intHSDate
+            mstrSQL &= "   AND TENPO  = " & Item.intHTenpo
+            mstrSQL &= "   AND SIIRE  = " & Item.intHSiire
+            mstrSQL &= "   AND DENP   = " & Item.intHDenp
+            mstrSQL &= "   AND GYO    = " & Item.intHGyo
             mstrSQL &= "   AND DELDATE = 0 "
 
             blnRet = FncSQL_Write_Exec()
@@ -250,15 +250,15 @@ Partial Public Class ClsSITZ
         Dim intRet As Integer = 0
 
         mstrSQL = " UPDATE SITZT SET "
-        mstrSQL &= "  SENDFLAG      = " & CStr(intSet)
+        mstrSQL &= "  SENDFLAG      = " & intSet
         mstrSQL &= " WHERE "
-        mstrSQL &= "       KAISYA   = " & CStr(mintKaisya)
+        mstrSQL &= "       KAISYA   = " & mintKaisya
         mstrSQL &= "   AND KUBN     = 32 "
         mstrSQL &= "   AND DELDATE  =  0 "
-        mstrSQL &= "   AND SENDFLAG =  " & CStr(intWhere)
-        mstrSQL &= "   AND S_DATE BETWEEN " & CStr(gintSDate_S) & " AND " & CStr(gintSDate_E)
-        mstrSQL &= "   AND TENPO  BETWEEN " & CStr(gintTenpo_S) & " AND " & CStr(gintTenpo_E)
-        mstrSQL &= "   AND SIIRE  BETWEEN " & CStr(gintSIIRE_S) & " AND " & CStr(gintSIIRE_E)
+        mstrSQL &= "   AND SENDFLAG =  " & intWhere
+        mstrSQL &= "   AND S_DATE BETWEEN " & gintSDate_S & " AND " & gintSDate_E
+        mstrSQL &= "   AND TENPO  BETWEEN " & gintTenpo_S & " AND " & gintTenpo_E
+        mstrSQL &= "   AND SIIRE  BETWEEN " & gintSIIRE_S & " AND " & gintSIIRE_E
 
         Try
             ' The command is given the open transaction so it runs on the connection as part of
@@ -300,13 +300,13 @@ Partial Public Class ClsSITZ
         mstrSQL &= "  ,NVL(SIIRE     , 0  ) AS SIIRE "
         mstrSQL &= "  ,SUM(NVL(SKEI  , 0  )) AS SKEI  "
         mstrSQL &= " FROM SITZT "
-        mstrSQL &= " WHERE KAISYA    = " & CStr(mintKaisya)
+        mstrSQL &= " WHERE KAISYA    = " & mintKaisya
         mstrSQL &= "   AND SENDFLAG  = 1 "
         mstrSQL &= "   AND DELDATE   = 0 "
         mstrSQL &= "   AND KUBN = 32 "
-        mstrSQL &= "   AND S_DATE BETWEEN " & CStr(gintSDate_S) & " AND " & CStr(gintSDate_E)
-        mstrSQL &= "   AND TENPO  BETWEEN " & CStr(gintTenpo_S) & " AND " & CStr(gintTenpo_E)
-        mstrSQL &= "   AND SIIRE  BETWEEN " & CStr(gintSIIRE_S) & " AND " & CStr(gintSIIRE_E)
+        mstrSQL &= "   AND S_DATE BETWEEN " & gintSDate_S & " AND " & gintSDate_E
+        mstrSQL &= "   AND TENPO  BETWEEN " & gintTenpo_S & " AND " & gintTenpo_E
+        mstrSQL &= "   AND SIIRE  BETWEEN " & gintSIIRE_S & " AND " & gintSIIRE_E
         mstrSQL &= " GROUP BY TENPO, SIIRE "
         mstrSQL &= " ORDER BY 1, 2 "
 
@@ -389,29 +389,29 @@ Partial Public Class ClsSITZ
         mstrSQL &= "  ,NVL(UKEI    ,0 ) AS UKEI   "
         mstrSQL &= " FROM SITZM "
         mstrSQL &= " WHERE "
-        mstrSQL &= "       KAISYA = " & CStr(mintKaisya)
+        mstrSQL &= "       KAISYA = " & mintKaisya
         mstrSQL &= "   AND  MKUBN   = 2 "
         mstrSQL &= "   AND  DELDATE = 0 "
         If Me.mudtKey.intS_DATE > 0 Then
-            mstrSQL &= "   AND S_DATE = " & CStr(Me.mudtKey.intS_DATE)
+            mstrSQL &= "   AND S_DATE = " & Me.mudtKey.intS_DATE
         End If
         If Me.mudtKey.intTENPO > 0 Then
-            mstrSQL &= "   AND TENPO  = " & CStr(Me.mudtKey.intTENPO)
+            mstrSQL &= "   AND TENPO  = " & Me.mudtKey.intTENPO
         End If
         If Me.mudtKey.intKUBN > 0 Then
-            mstrSQL &= "   AND KUBN   = " & CStr(Me.mudtKey.intKUBN)
+            mstrSQL &= "   AND KUBN   = " & Me.mudtKey.intKUBN
         End If
         If Me.mudtKey.intSIIRE > 0 Then
-            mstrSQL &= "   AND SIIRE  = " & CStr(Me.mudtKey.intSIIRE)
+            mstrSQL &= "   AND SIIRE  = " & Me.mudtKey.intSIIRE
         End If
         If Me.mudtKey.intSEQ > 0 Then
-            mstrSQL &= "   AND SEQ    = " & CStr(Me.mudtKey.intSEQ)
+            mstrSQL &= "   AND SEQ    = " & Me.mudtKey.intSEQ
         End If
         If Me.mudtKey.intDDATE > 0 Then
-            mstrSQL &= "   AND DDATE  = " & CStr(Me.mudtKey.intDDATE)
+            mstrSQL &= "   AND DDATE  = " & Me.mudtKey.intDDATE
         End If
         If Me.mudtKey.intDENP > 0 Then
-            mstrSQL &= "   AND DENP   = " & CStr(Me.mudtKey.intDENP)
+            mstrSQL &= "   AND DENP   = " & Me.mudtKey.intDENP
         End If
         mstrSQL &= " ORDER BY SEQ , GYO "
 
@@ -504,30 +504,30 @@ Partial Public Class ClsSITZ
             mstrSQL &= "  FROM SITZT "
         End If
         mstrSQL &= " WHERE "
-        mstrSQL &= "       KAISYA = " & CStr(mintKaisya)
+        mstrSQL &= "       KAISYA = " & mintKaisya
         If Me.mudtKey.intS_DATE > 0 Then
-            mstrSQL &= "   AND S_DATE = " & CStr(Me.mudtKey.intS_DATE)
+            mstrSQL &= "   AND S_DATE = " & Me.mudtKey.intS_DATE
         End If
         If Me.mudtKey.intTENPO > 0 Then
-            mstrSQL &= "   AND TENPO  = " & CStr(Me.mudtKey.intTENPO)
+            mstrSQL &= "   AND TENPO  = " & Me.mudtKey.intTENPO
         End If
         If Me.mudtKey.intKUBN > 0 Then
-            mstrSQL &= "   AND KUBN   = " & CStr(Me.mudtKey.intKUBN)
+            mstrSQL &= "   AND KUBN   = " & Me.mudtKey.intKUBN
         End If
         If Me.mudtKey.intSIIRE > 0 Then
-            mstrSQL &= "   AND SIIRE  = " & CStr(Me.mudtKey.intSIIRE)
+            mstrSQL &= "   AND SIIRE  = " & Me.mudtKey.intSIIRE
         End If
         If Me.mudtKey.intSEQ > 0 Then
-            mstrSQL &= "   AND SEQ    = " & CStr(Me.mudtKey.intSEQ)
+            mstrSQL &= "   AND SEQ    = " & Me.mudtKey.intSEQ
         End If
         If Me.mudtKey.intDDATE > 0 Then
-            mstrSQL &= "   AND DDATE  = " & CStr(Me.mudtKey.intDDATE)
+            mstrSQL &= "   AND DDATE  = " & Me.mudtKey.intDDATE
         End If
         If Me.mudtKey.intDENP > 0 Then
-            mstrSQL &= "   AND DENP   = " & CStr(Me.mudtKey.intDENP)
+            mstrSQL &= "   AND DENP   = " & Me.mudtKey.intDENP
         End If
         If blnGYO_Chk = True Then
-            mstrSQL &= "   AND GYO  = " & CStr(Me.mintGyo)
+            mstrSQL &= "   AND GYO  = " & Me.mintGyo
             mstrSQL &= "   AND BGYO = 0 "
         End If
         mstrSQL &= "   AND DELDATE IN ( 0 , 99999999 ) "
@@ -559,24 +559,24 @@ Partial Public Class ClsSITZ
         mstrSQL &= "  FROM ( SELECT SEQ "
         mstrSQL &= "           FROM SITZT "
         mstrSQL &= " WHERE "
-        mstrSQL &= "       KAISYA = " & CStr(mintKaisya)
+        mstrSQL &= "       KAISYA = " & mintKaisya
         If Me.mudtKey.intS_DATE > 0 Then
-            mstrSQL &= "   AND S_DATE = " & CStr(Me.mudtKey.intS_DATE)
+            mstrSQL &= "   AND S_DATE = " & Me.mudtKey.intS_DATE
         End If
         If Me.mudtKey.intTENPO > 0 Then
-            mstrSQL &= "   AND TENPO  = " & CStr(Me.mudtKey.intTENPO)
+            mstrSQL &= "   AND TENPO  = " & Me.mudtKey.intTENPO
         End If
         If Me.mudtKey.intKUBN > 0 Then
-            mstrSQL &= "   AND KUBN   = " & CStr(Me.mudtKey.intKUBN)
+            mstrSQL &= "   AND KUBN   = " & Me.mudtKey.intKUBN
         End If
         If Me.mudtKey.intSIIRE > 0 Then
-            mstrSQL &= "   AND SIIRE  = " & CStr(Me.mudtKey.intSIIRE)
+            mstrSQL &= "   AND SIIRE  = " & Me.mudtKey.intSIIRE
         End If
         If Me.mudtKey.intDDATE > 0 Then
-            mstrSQL &= "   AND DDATE  = " & CStr(Me.mudtKey.intDDATE)
+            mstrSQL &= "   AND DDATE  = " & Me.mudtKey.intDDATE
         End If
         If Me.mudtKey.intDENP > 0 Then
-            mstrSQL &= "   AND DENP   = " & CStr(Me.mudtKey.intDENP)
+            mstrSQL &= "   AND DENP   = " & Me.mudtKey.intDENP
         End If
         mstrSQL &= "   AND DELDATE IN ( 0 , 99999999 ) "
         mstrSQL &= "          GROUP BY SEQ ) "
@@ -606,24 +606,24 @@ Partial Public Class ClsSITZ
         mstrSQL = ""
         mstrSQL &= " SELECT NVL(SEQ , 0) AS SEQ  FROM SITZT "
         mstrSQL &= " WHERE "
-        mstrSQL &= "       KAISYA = " & CStr(mintKaisya)
+        mstrSQL &= "       KAISYA = " & mintKaisya
         If Me.mudtKey.intS_DATE > 0 Then
-            mstrSQL &= "   AND S_DATE = " & CStr(Me.mudtKey.intS_DATE)
+            mstrSQL &= "   AND S_DATE = " & Me.mudtKey.intS_DATE
         End If
         If Me.mudtKey.intTENPO > 0 Then
-            mstrSQL &= "   AND TENPO  = " & CStr(Me.mudtKey.intTENPO)
+            mstrSQL &= "   AND TENPO  = " & Me.mudtKey.intTENPO
         End If
         If Me.mudtKey.intKUBN > 0 Then
-            mstrSQL &= "   AND KUBN   = " & CStr(Me.mudtKey.intKUBN)
+            mstrSQL &= "   AND KUBN   = " & Me.mudtKey.intKUBN
         End If
         If Me.mudtKey.intSIIRE > 0 Then
-            mstrSQL &= "   AND SIIRE  = " & CStr(Me.mudtKey.intSIIRE)
+            mstrSQL &= "   AND SIIRE  = " & Me.mudtKey.intSIIRE
         End If
         If Me.mudtKey.intDDATE > 0 Then
-            mstrSQL &= "   AND DDATE  = " & CStr(Me.mudtKey.intDDATE)
+            mstrSQL &= "   AND DDATE  = " & Me.mudtKey.intDDATE
         End If
         If Me.mudtKey.intDENP > 0 Then
-            mstrSQL &= "   AND DENP   = " & CStr(Me.mudtKey.intDENP)
+            mstrSQL &= "   AND DENP   = " & Me.mudtKey.intDENP
         End If
         mstrSQL &= "   AND DELDATE IN ( 0 , 99999999 ) "
 

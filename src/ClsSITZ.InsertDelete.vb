@@ -747,7 +747,7 @@ Partial Public Class ClsSITZ
 
                         ' Last-purchase data is written only when the XML setting is 1, the line
                         ' has a JAN, intTOKUBAI is 0 and intERR is 0.
-                        If (CInt(mobjcommDB.Xml初期設定.Xml最終仕入Set) = 1) Then
+                        If (mobjcommDB.Xml初期設定.Xml最終仕入Set = 1) Then
 
                             If mudtM(intLine).lngJAN > 0 Then
                                 If mudtM(intLine).intTOKUBAI = 0 Then

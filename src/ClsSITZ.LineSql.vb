@@ -17,8 +17,8 @@ Partial Public Class ClsSITZ
 
 
         ' Colour and size names go through Fncバイトカット with 10 before their quotes are doubled.
-        strColoName = Fncバイトカット((Item.strCOLONAME), 10)
-        strSizeName = Fncバイトカット((Item.strSIZENAME), 10)
+        strColoName = Fncバイトカット(Item.strCOLONAME, 10)
+        strSizeName = Fncバイトカット(Item.strSIZENAME, 10)
 
 
         ' KKEI, KKEIS and KKEIN are copied from the DKEI values before mintSign is applied further

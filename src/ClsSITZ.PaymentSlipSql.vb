@@ -102,49 +102,49 @@ Partial Public Class ClsSITZ
         mstrSQL = mstrSQL & " , " & mlngTANTO
         ' In this list each Japanese label sits below the value it names, so this first amount is
         ' TKOSU, not TANTO.
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTKOSU) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTKOSU * mintSign
         '//個数
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTDKEI) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTDKEI * mintSign
         '//伝票計
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTDKEIS) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTDKEIS * mintSign
         '//伝票計消費税
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTDKEIN) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTDKEIN * mintSign
         '//伝票計税抜く
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTUKEI) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTUKEI * mintSign
         '//累計
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTUKEIS) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTUKEIS * mintSign
         '//累計消費税
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTUKEIN) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTUKEIN * mintSign
         '//累計税抜
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decSZEI_TAISYO_D) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decSZEI_TAISYO_D * mintSign
         '//課税対象額４
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decSZEI_TAISYO_U) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decSZEI_TAISYO_U * mintSign
         '//課税対象額５
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decUZEI_TAISYO_D) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decUZEI_TAISYO_D * mintSign
         '//非課税対象額
 
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decUZEI_TAISYO_U) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decUZEI_TAISYO_U * mintSign
         '//非計上額税対象額
 
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decHZEI_TAISYO_D) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decHZEI_TAISYO_D * mintSign
         '//不課税対象額
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decHZEI_TAISYO_U) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decHZEI_TAISYO_U * mintSign
         '//非課税対象額
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decNEBIKI) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decNEBIKI * mintSign
         '//値引
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decSORYO) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decSORYO * mintSign
         '//送料
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTAXKIN) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTAXKIN * mintSign
         '//消費税
         mstrSQL = mstrSQL & " , " & mudtT.intITAK
         '//委託区分
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decSKEI) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decSKEI * mintSign
         '//伝票計消費税
         mstrSQL = mstrSQL & " , " & mudtT.lngTEGATA
         '//手形ｺｰﾄﾞ
         mstrSQL = mstrSQL & " , " & mudtT.intTEDATE
         '//手形回収日
-        mstrSQL = mstrSQL & " , " & CDec(mudtT.decTESURYO) * mintSign
+        mstrSQL = mstrSQL & " , " & mudtT.decTESURYO * mintSign
         '//手形手数料
         mstrSQL = mstrSQL & " , " & mudtT.lngZAN
         '//残高
@@ -167,18 +167,18 @@ Partial Public Class ClsSITZ
         mstrSQL = mstrSQL & " , " & mudtT.intDENPR
         '//旧伝票番号
 
-        mstrSQL = mstrSQL & " , " & " " & CDec(mudtT.decTKKEI) * mintSign
+        mstrSQL = mstrSQL & " , " & " " & mudtT.decTKKEI * mintSign
         '//累計値引含む
-        mstrSQL = mstrSQL & " , " & " " & CDec(mudtT.decTKKEIS) * mintSign
+        mstrSQL = mstrSQL & " , " & " " & mudtT.decTKKEIS * mintSign
         '//累計消費税値引含む
-        mstrSQL = mstrSQL & " , " & " " & CDec(mudtT.decTKKEIN) * mintSign
+        mstrSQL = mstrSQL & " , " & " " & mudtT.decTKKEIN * mintSign
         '//累計消費税抜き
-        mstrSQL = mstrSQL & " , " & " " & CDec(mudtT.decTPKEIN) * mintSign
+        mstrSQL = mstrSQL & " , " & " " & mudtT.decTPKEIN * mintSign
         '//累計税抜
 
-        mstrSQL = mstrSQL & " , " & " " & CDec(mudtT.decSZEI_TAISYO_K) * mintSign
+        mstrSQL = mstrSQL & " , " & " " & mudtT.decSZEI_TAISYO_K * mintSign
         '//課税対象額（軽減税率）
-        mstrSQL = mstrSQL & " , " & " " & CDec(mudtT.decTAXKKIN) * mintSign
+        mstrSQL = mstrSQL & " , " & " " & mudtT.decTAXKKIN * mintSign
         '//軽減消費税
 
         mstrSQL = mstrSQL & " , " & " " & mudtKey.intCYOUAI     '//調整
@@ -205,49 +205,49 @@ Partial Public Class ClsSITZ
         mstrSQL = mstrSQL & "   TANTO         = " & mlngTANTO
 
         '//担当
-        mstrSQL = mstrSQL & "  ,TKOSU         = " & CDec(mudtT.decTKOSU) * mintSign
+        mstrSQL = mstrSQL & "  ,TKOSU         = " & mudtT.decTKOSU * mintSign
         '//個数
-        mstrSQL = mstrSQL & "  ,TDKEI         = " & CDec(mudtT.decTDKEI) * mintSign
+        mstrSQL = mstrSQL & "  ,TDKEI         = " & mudtT.decTDKEI * mintSign
         '//伝票計
-        mstrSQL = mstrSQL & "  ,TDKEIS        = " & CDec(mudtT.decTDKEIS) * mintSign
+        mstrSQL = mstrSQL & "  ,TDKEIS        = " & mudtT.decTDKEIS * mintSign
         '//伝票計消費税
-        mstrSQL = mstrSQL & "  ,TDKEIN        = " & CDec(mudtT.decTDKEIN) * mintSign
+        mstrSQL = mstrSQL & "  ,TDKEIN        = " & mudtT.decTDKEIN * mintSign
         '//伝票計税抜く
-        mstrSQL = mstrSQL & "  ,TUKEI         = " & CDec(mudtT.decTUKEI) * mintSign
+        mstrSQL = mstrSQL & "  ,TUKEI         = " & mudtT.decTUKEI * mintSign
         '//累計
-        mstrSQL = mstrSQL & "  ,TUKEIS        = " & CDec(mudtT.decTUKEIS) * mintSign
+        mstrSQL = mstrSQL & "  ,TUKEIS        = " & mudtT.decTUKEIS * mintSign
         '//累計消費税
-        mstrSQL = mstrSQL & "  ,TUKEIN        = " & CDec(mudtT.decTUKEIN) * mintSign
+        mstrSQL = mstrSQL & "  ,TUKEIN        = " & mudtT.decTUKEIN * mintSign
         '//累計税抜
-        mstrSQL = mstrSQL & "  ,SZEI_TAISYO_D = " & CDec(mudtT.decSZEI_TAISYO_D) * mintSign
+        mstrSQL = mstrSQL & "  ,SZEI_TAISYO_D = " & mudtT.decSZEI_TAISYO_D * mintSign
         '//課税対象額４
-        mstrSQL = mstrSQL & "  ,SZEI_TAISYO_U = " & CDec(mudtT.decSZEI_TAISYO_U) * mintSign
+        mstrSQL = mstrSQL & "  ,SZEI_TAISYO_U = " & mudtT.decSZEI_TAISYO_U * mintSign
         '//課税対象額５
-        mstrSQL = mstrSQL & "  ,UZEI_TAISYO_D = " & CDec(mudtT.decUZEI_TAISYO_D) * mintSign
+        mstrSQL = mstrSQL & "  ,UZEI_TAISYO_D = " & mudtT.decUZEI_TAISYO_D * mintSign
         '//非課税対象額
 
-        mstrSQL = mstrSQL & "  ,UZEI_TAISYO_U = " & CDec(mudtT.decUZEI_TAISYO_U) * mintSign
+        mstrSQL = mstrSQL & "  ,UZEI_TAISYO_U = " & mudtT.decUZEI_TAISYO_U * mintSign
         '//非計上額税対象額
 
-        mstrSQL = mstrSQL & "  ,HZEI_TAISYO_D = " & CDec(mudtT.decHZEI_TAISYO_D) * mintSign
+        mstrSQL = mstrSQL & "  ,HZEI_TAISYO_D = " & mudtT.decHZEI_TAISYO_D * mintSign
         '//不課税対象額
-        mstrSQL = mstrSQL & "  ,HZEI_TAISYO_U = " & CDec(mudtT.decHZEI_TAISYO_U) * mintSign
+        mstrSQL = mstrSQL & "  ,HZEI_TAISYO_U = " & mudtT.decHZEI_TAISYO_U * mintSign
         '//非課税対象額
-        mstrSQL = mstrSQL & "  ,NEBIKI        = " & CDec(mudtT.decNEBIKI) * mintSign
+        mstrSQL = mstrSQL & "  ,NEBIKI        = " & mudtT.decNEBIKI * mintSign
         '//値引
-        mstrSQL = mstrSQL & "  ,SORYO         = " & CDec(mudtT.decSORYO) * mintSign
+        mstrSQL = mstrSQL & "  ,SORYO         = " & mudtT.decSORYO * mintSign
         '//送料
-        mstrSQL = mstrSQL & "  ,TAXKIN        = " & CDec(mudtT.decTAXKIN) * mintSign
+        mstrSQL = mstrSQL & "  ,TAXKIN        = " & mudtT.decTAXKIN * mintSign
         '//消費税
         mstrSQL = mstrSQL & "  ,ITAK          = " & mudtT.intITAK
         '//委託区分
-        mstrSQL = mstrSQL & "  ,SKEI          = " & CDec(mudtT.decSKEI) * mintSign
+        mstrSQL = mstrSQL & "  ,SKEI          = " & mudtT.decSKEI * mintSign
         '//伝票計消費税
         mstrSQL = mstrSQL & "  ,TEGATA        = " & mudtT.lngTEGATA
         '//手形ｺｰﾄﾞ
         mstrSQL = mstrSQL & "  ,TEDATE        = " & mudtT.intTEDATE
         '//手形回収日
-        mstrSQL = mstrSQL & "  ,TESURYO       = " & CDec(mudtT.decTESURYO) * mintSign
+        mstrSQL = mstrSQL & "  ,TESURYO       = " & mudtT.decTESURYO * mintSign
         '//手形手数料
         mstrSQL = mstrSQL & "  ,ZAN           = " & mudtT.lngZAN
         '//残高
@@ -264,17 +264,17 @@ Partial Public Class ClsSITZ
         mstrSQL = mstrSQL & "  ,DENPR         = " & mudtT.intDENPR
         '//旧伝票番号
 
-        mstrSQL = mstrSQL & "  ,TKKEI         = " & CDec(mudtT.decTKKEI) * mintSign
+        mstrSQL = mstrSQL & "  ,TKKEI         = " & mudtT.decTKKEI * mintSign
         '//累計値引含む
-        mstrSQL = mstrSQL & "  ,TKKEIS        = " & CDec(mudtT.decTKKEIS) * mintSign
+        mstrSQL = mstrSQL & "  ,TKKEIS        = " & mudtT.decTKKEIS * mintSign
         '//累計消費税値引含む
-        mstrSQL = mstrSQL & "  ,TKKEIN        = " & CDec(mudtT.decTKKEIN) * mintSign
+        mstrSQL = mstrSQL & "  ,TKKEIN        = " & mudtT.decTKKEIN * mintSign
         '//累計消費税抜き
-        mstrSQL = mstrSQL & "  ,TPKEIN        = " & CDec(mudtT.decTPKEIN) * mintSign
+        mstrSQL = mstrSQL & "  ,TPKEIN        = " & mudtT.decTPKEIN * mintSign
         '//累計税抜
-        mstrSQL = mstrSQL & "  ,SZEI_TAISYO_K = " & CDec(mudtT.decSZEI_TAISYO_K) * mintSign
+        mstrSQL = mstrSQL & "  ,SZEI_TAISYO_K = " & mudtT.decSZEI_TAISYO_K * mintSign
         '//課税対象額（軽減税率）
-        mstrSQL = mstrSQL & "  ,TAXKKIN       = " & CDec(mudtT.decTAXKKIN) * mintSign
+        mstrSQL = mstrSQL & "  ,TAXKKIN       = " & mudtT.decTAXKKIN * mintSign
         '//軽減消費税
 
         mstrSQL = mstrSQL & "  ,CYOUAI        = " & mudtKey.intCYOUAI     '//調整

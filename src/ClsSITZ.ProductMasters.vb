@@ -186,8 +186,8 @@ Partial Public Class ClsSITZ
                 .mudtHINBAN(0).mintLABELNO = Item.intLABELNO
                 .mudtHINBAN(0).mdecUKIN = Item.decUKIN
                 ' Cost and price arrive as integers and are stored as Decimal.
-                .mudtHINBAN(0).mdecGENKA = CDec(Item.intGENKA)
-                .mudtHINBAN(0).mdecPRES = CDec(Item.intPRES)
+                .mudtHINBAN(0).mdecGENKA = Item.intGENKA
+                .mudtHINBAN(0).mdecPRES = Item.intPRES
                 .mudtHINBAN(0).mintITAK = Item.intITAK
                 strCol = Fncバイトカット(Item.strCOLONAME, 10)
                 .mudtHINBAN(0).mdecTEIKA = Item.decTEIKA
@@ -264,9 +264,9 @@ Partial Public Class ClsSITZ
             .mbln有効(HINBAN_UKIN) = True
             .mudtHINBAN(0).mdecUKIN = Item.decUKIN
             .mbln有効(HINBAN_GENKA) = True
-            .mudtHINBAN(0).mdecGENKA = CDec(Item.intGENKA)
+            .mudtHINBAN(0).mdecGENKA = Item.intGENKA
             .mbln有効(HINBAN_PRES) = True
-            .mudtHINBAN(0).mdecPRES = CDec(Item.intPRES)
+            .mudtHINBAN(0).mdecPRES = Item.intPRES
             .mbln有効(HINBAN_ITAK) = True
             .mudtHINBAN(0).mintITAK = Item.intITAK
 

@@ -208,7 +208,7 @@ Partial Public Class ClsSITZ
 		' The history switch is read from the settings on every call; when it is off the function
 		' returns True without writing anything, so callers cannot tell that the write was
 		' skipped.
-		mblnMoniter = CBool(mobjcommDB.Xml初期設定.Xml履歴実行)
+		mblnMoniter = mobjcommDB.Xml初期設定.Xml履歴実行
 		If (mblnMoniter = False) Then
 			Return blnRtn
 		End If

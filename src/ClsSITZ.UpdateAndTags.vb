@@ -452,7 +452,7 @@ Partial Public Class ClsSITZ
 
                 ' Last-purchase records are kept only when this setting is 1. They are never
                 ' written for lines with TOKUBAI other than 0 or for lines without a JAN.
-                If CInt(mobjcommDB.Xml初期設定.Xml最終仕入Set) = 1 Then
+                If mobjcommDB.Xml初期設定.Xml最終仕入Set = 1 Then
 
                     If (mudtM(intLine).lngJAN > 0) And _
                         (mudtM(intLine).intTOKUBAI = 0) Then
