@@ -562,14 +562,6 @@ Partial Public Class ClsSITZ
     '------------------------------------------------------------
     Public Sub fncINS_Zandaka()
 
-
-        Dim r As Boolean
-
-
-        '初期化
-
-        r = True
-
         ' This leaves KUBN set to 0 on the shared key for every later call, and the balance
         ' queries in this class all select KUBN 0.
         mudtKey.intKUBN = 0

@@ -195,82 +195,79 @@ Partial Public Class ClsSITZ
 
         Dim strColoName As String
         Dim strSizeName As String
-        Dim intNo As Integer
 
-        strColoName = Fncバイトカット((mudtM(intLine).strCOLONAME), 10)
-        strSizeName = Fncバイトカット((mudtM(intLine).strSIZENAME), 10)
-
-        intNo = intLine
+        strColoName = Fncバイトカット(mudtM(intLine).strCOLONAME, 10)
+        strSizeName = Fncバイトカット(mudtM(intLine).strSIZENAME, 10)
 
         ' The copy writes into the mudtM element itself, so that element keeps the copied totals
         ' after this call.
         If mintMate < 2 Then
-            mudtM(intNo).decKKEI = mudtM(intNo).decDKEI '納品形態以外の発注の時、仮計<実エリア>に納品計<実エリア>を設定する
-            mudtM(intNo).decKKEIS = mudtM(intNo).decDKEIS '納品形態以外の発注の時、仮計<小計エリア>に納品計<小計エリア>を設定する
-            mudtM(intNo).decKKEIN = mudtM(intNo).decDKEIN '納品形態以外の発注の時、仮計<伝票計エリア>に納品計<伝票計エリア>を設定する
+            mudtM(intLine).decKKEI = mudtM(intLine).decDKEI '納品形態以外の発注の時、仮計<実エリア>に納品計<実エリア>を設定する
+            mudtM(intLine).decKKEIS = mudtM(intLine).decDKEIS '納品形態以外の発注の時、仮計<小計エリア>に納品計<小計エリア>を設定する
+            mudtM(intLine).decKKEIN = mudtM(intLine).decDKEIN '納品形態以外の発注の時、仮計<伝票計エリア>に納品計<伝票計エリア>を設定する
         End If
 
         mstrSQL = " UPDATE SITZM SET "
-        mstrSQL = mstrSQL & "  MKUBN      = " & mudtM(intNo).intMKUBN
-        mstrSQL = mstrSQL & " ,BGYO       = " & mudtM(intNo).intBGYO
+        mstrSQL = mstrSQL & "  MKUBN      = " & mudtM(intLine).intMKUBN
+        mstrSQL = mstrSQL & " ,BGYO       = " & mudtM(intLine).intBGYO
         If gblnUseDataTanto Then
-            mstrSQL = mstrSQL & " ,TANTO      = " & mudtM(intNo).lngTANTO
+            mstrSQL = mstrSQL & " ,TANTO      = " & mudtM(intLine).lngTANTO
         Else
             mstrSQL = mstrSQL & " ,TANTO      = " & mlngTANTO
         End If
-        mstrSQL = mstrSQL & " ,MAKER      = " & mudtM(intNo).intMAKER
-        mstrSQL = mstrSQL & " ,BUMON      = " & mudtM(intNo).intBUMON
-        mstrSQL = mstrSQL & " ,JAN        = " & mudtM(intNo).lngJAN
-        mstrSQL = mstrSQL & " ,TOKUBAI    = " & mudtM(intNo).intTOKUBAI
-        mstrSQL = mstrSQL & " ,HAHOU      = " & mudtM(intNo).intHAHOU
-        mstrSQL = mstrSQL & " ,ITAK       = " & mudtM(intNo).intITAK
-        mstrSQL = mstrSQL & " ,TAXKUBN    = " & mudtM(intNo).intTAXKUBN
+        mstrSQL = mstrSQL & " ,MAKER      = " & mudtM(intLine).intMAKER
+        mstrSQL = mstrSQL & " ,BUMON      = " & mudtM(intLine).intBUMON
+        mstrSQL = mstrSQL & " ,JAN        = " & mudtM(intLine).lngJAN
+        mstrSQL = mstrSQL & " ,TOKUBAI    = " & mudtM(intLine).intTOKUBAI
+        mstrSQL = mstrSQL & " ,HAHOU      = " & mudtM(intLine).intHAHOU
+        mstrSQL = mstrSQL & " ,ITAK       = " & mudtM(intLine).intITAK
+        mstrSQL = mstrSQL & " ,TAXKUBN    = " & mudtM(intLine).intTAXKUBN
         ' The sign rule is the same as for the insert: only KOSU and the total columns are
         ' multiplied by mintSign.
-        mstrSQL = mstrSQL & " ,KOSU       = " & mudtM(intNo).decKOSU * mintSign
-        mstrSQL = mstrSQL & " ,DKIN       = " & mudtM(intNo).decDKIN
-        mstrSQL = mstrSQL & " ,DKINS      = " & mudtM(intNo).decDKINS
-        mstrSQL = mstrSQL & " ,DKINN      = " & mudtM(intNo).decDKINN
-        mstrSQL = mstrSQL & " ,UKIN       = " & mudtM(intNo).decUKIN
-        mstrSQL = mstrSQL & " ,UKINS      = " & mudtM(intNo).decUKINS
-        mstrSQL = mstrSQL & " ,UKINN      = " & mudtM(intNo).decUKINN
-        mstrSQL = mstrSQL & " ,DKEI       = " & mudtM(intNo).decDKEI * mintSign
-        mstrSQL = mstrSQL & " ,DKEIS      = " & mudtM(intNo).decDKEIS * mintSign
-        mstrSQL = mstrSQL & " ,DKEIN      = " & mudtM(intNo).decDKEIN * mintSign
-        mstrSQL = mstrSQL & " ,UKEI       = " & mudtM(intNo).decUKEI * mintSign
-        mstrSQL = mstrSQL & " ,UKEIS      = " & mudtM(intNo).decUKEIS * mintSign
-        mstrSQL = mstrSQL & " ,UKEIN      = " & mudtM(intNo).decUKEIN * mintSign
-        mstrSQL = mstrSQL & " ,ZKOSIN     = " & mudtM(intNo).intZKOSIN
+        mstrSQL = mstrSQL & " ,KOSU       = " & mudtM(intLine).decKOSU * mintSign
+        mstrSQL = mstrSQL & " ,DKIN       = " & mudtM(intLine).decDKIN
+        mstrSQL = mstrSQL & " ,DKINS      = " & mudtM(intLine).decDKINS
+        mstrSQL = mstrSQL & " ,DKINN      = " & mudtM(intLine).decDKINN
+        mstrSQL = mstrSQL & " ,UKIN       = " & mudtM(intLine).decUKIN
+        mstrSQL = mstrSQL & " ,UKINS      = " & mudtM(intLine).decUKINS
+        mstrSQL = mstrSQL & " ,UKINN      = " & mudtM(intLine).decUKINN
+        mstrSQL = mstrSQL & " ,DKEI       = " & mudtM(intLine).decDKEI * mintSign
+        mstrSQL = mstrSQL & " ,DKEIS      = " & mudtM(intLine).decDKEIS * mintSign
+        mstrSQL = mstrSQL & " ,DKEIN      = " & mudtM(intLine).decDKEIN * mintSign
+        mstrSQL = mstrSQL & " ,UKEI       = " & mudtM(intLine).decUKEI * mintSign
+        mstrSQL = mstrSQL & " ,UKEIS      = " & mudtM(intLine).decUKEIS * mintSign
+        mstrSQL = mstrSQL & " ,UKEIN      = " & mudtM(intLine).decUKEIN * mintSign
+        mstrSQL = mstrSQL & " ,ZKOSIN     = " & mudtM(intLine).intZKOSIN
         ' An update sets HENDATE but leaves SETDATE, TNMTNO, HSDATE, HDENP, HGYO and MGYO as they
         ' were inserted.
         mstrSQL = mstrSQL & " ,HENDATE    = " & mintSysDate
         mstrSQL = mstrSQL & " ,KOSDATE    = " & mintSysDate
         mstrSQL = mstrSQL & " ,KOSTIME    = " & mintSystime
         mstrSQL = mstrSQL & " ,PGMID      = '" & Replace(mstrPGMID, "'", "''") & "'"
-        mstrSQL = mstrSQL & "  ,HINBAN    = '" & Replace(mudtM(intNo).strHINBAN, "'", "''") & "'"
-        mstrSQL = mstrSQL & "  ,COLONO    = " & mudtM(intNo).intCOLONO
-        mstrSQL = mstrSQL & "  ,SIZENO    = " & mudtM(intNo).intSIZENO
-        mstrSQL = mstrSQL & "  ,KISETU    = " & mudtM(intNo).intKISETU
-        mstrSQL = mstrSQL & "  ,KKEI      = " & mudtM(intNo).decKKEI * mintSign
-        mstrSQL = mstrSQL & "  ,KKEIS     = " & mudtM(intNo).decKKEIS * mintSign
-        mstrSQL = mstrSQL & "  ,KKEIN     = " & mudtM(intNo).decKKEIN * mintSign
-        mstrSQL = mstrSQL & "  ,PKEIN     = " & mudtM(intNo).decPKEIN * mintSign
-        mstrSQL = mstrSQL & "  ,NDATE     = " & mudtM(intNo).intNDATE
+        mstrSQL = mstrSQL & "  ,HINBAN    = '" & Replace(mudtM(intLine).strHINBAN, "'", "''") & "'"
+        mstrSQL = mstrSQL & "  ,COLONO    = " & mudtM(intLine).intCOLONO
+        mstrSQL = mstrSQL & "  ,SIZENO    = " & mudtM(intLine).intSIZENO
+        mstrSQL = mstrSQL & "  ,KISETU    = " & mudtM(intLine).intKISETU
+        mstrSQL = mstrSQL & "  ,KKEI      = " & mudtM(intLine).decKKEI * mintSign
+        mstrSQL = mstrSQL & "  ,KKEIS     = " & mudtM(intLine).decKKEIS * mintSign
+        mstrSQL = mstrSQL & "  ,KKEIN     = " & mudtM(intLine).decKKEIN * mintSign
+        mstrSQL = mstrSQL & "  ,PKEIN     = " & mudtM(intLine).decPKEIN * mintSign
+        mstrSQL = mstrSQL & "  ,NDATE     = " & mudtM(intLine).intNDATE
         mstrSQL = mstrSQL & "  ,CYOUAI     = " & mudtKey.intCYOUAI
         ' DELDATE is set from intERR. This can change whether the row still matches the DELDATE
         ' filter on later updates and deletes.
-        mstrSQL = mstrSQL & " ,DELDATE = " & mudtM(intNo).intERR
+        mstrSQL = mstrSQL & " ,DELDATE = " & mudtM(intLine).intERR
         ' DDATE and DENP are set, not matched. The row is found only by the key columns and GYO.
         mstrSQL = mstrSQL & "  ,DDATE  = " & mudtKey.intDDATE
         mstrSQL = mstrSQL & "  ,DENP   = " & mudtKey.intDENP
-        mstrSQL = mstrSQL & "  ,MPOS      = " & mudtM(intNo).intMPOS
-        mstrSQL = mstrSQL & "  ,SIZEPAT   = " & mudtM(intNo).intSIZEPAT
+        mstrSQL = mstrSQL & "  ,MPOS      = " & mudtM(intLine).intMPOS
+        mstrSQL = mstrSQL & "  ,SIZEPAT   = " & mudtM(intLine).intSIZEPAT
         If mbln単価対応値引 Then
-            mstrSQL = mstrSQL & "  ,NFLAG     = " & mudtM(intNo).intNFLAG
+            mstrSQL = mstrSQL & "  ,NFLAG     = " & mudtM(intLine).intNFLAG
         End If
         If mbln為替 Then
-            mstrSQL = mstrSQL & "  ,WDKIN   = " & mudtM(intNo).decWDKIN
-            mstrSQL = mstrSQL & "  ,SENDFLAG   = " & mudtM(intNo).intSENDFLAG
+            mstrSQL = mstrSQL & "  ,WDKIN   = " & mudtM(intLine).decWDKIN
+            mstrSQL = mstrSQL & "  ,SENDFLAG   = " & mudtM(intLine).intSENDFLAG
         End If
         mstrSQL = mstrSQL & " ,SSIZE    = '" & Replace(strSizeName, "'", "''") & "'"
         mstrSQL = mstrSQL & " ,COLOR    = '" & Replace(strColoName, "'", "''") & "'"

@@ -237,11 +237,9 @@ Partial Public Class ClsSITZ
 
         Dim X As Integer
         Dim strSQL As String
-        Dim lngS_DATE As Integer
         Dim blnRetValue As Boolean
 
         blnRetValue = True
-        lngS_DATE = mudtKey.intS_DATE
 
         If mintMD_udt_Max <= 0 Then
 
@@ -256,7 +254,7 @@ Partial Public Class ClsSITZ
 
                     .mintKAISYA = mintKaisya
                     .mintBFLAG = 2
-                    .mintSDATE = lngS_DATE
+                    .mintSDATE = mudtKey.intS_DATE
                     .mintDENP = mudtKey.intSEQ
 
                     ' The timestamp is taken again for each row, so rows of one slip can carry

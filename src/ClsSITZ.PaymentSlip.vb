@@ -27,9 +27,6 @@ Partial Public Class ClsSITZ
     ''' </summary>
     Public Sub fncUPde_Zandaka()
 
-        Dim blnKey As Boolean
-        blnKey = True
-
         ' KUBN is forced to 0 before the SQL is built, so both the SET and the WHERE use 0; this
         ' row stays outside the 21–39 range that the slip queries read.
         mudtKey.intKUBN = 0
@@ -79,8 +76,6 @@ Partial Public Class ClsSITZ
 
 
         '*** 処理分岐 ***
-        Dim intReturn As Integer
-        intReturn = 1
         Select Case intType
             Case 0   '*** 登録処理
                 fncINS_Zandaka()
@@ -156,7 +151,6 @@ Partial Public Class ClsSITZ
     '*           False :  NG
     '********************************************************************************
     Public Function FncSQL_Write_Exec() As Boolean
-        Dim intI As Integer
         Try
             ' Binding to mtrnOracle puts every statement in the open transaction; on failure the
             ' whole transaction is rolled back, including earlier lines of the same loop, so
@@ -169,7 +163,7 @@ Partial Public Class ClsSITZ
             End With
             ' The affected-row count is ignored, so an UPDATE that matches nothing still returns
             ' True.
-            intI = mcmdMate.ExecuteNonQuery
+            mcmdMate.ExecuteNonQuery()
 
             Return True
 
@@ -389,7 +383,6 @@ Partial Public Class ClsSITZ
     End Function
 
     Public Function fnc支払伝票Last_Gyo_Get() As Boolean
-        Dim dtrSITZ As OracleDataReader
         ' No DELDATE or KUBN filter here, so soft-deleted lines and rows of any KUBN count toward
         ' the maximum and new line numbers never reuse theirs.
         Dim blnReturn As Boolean
@@ -436,10 +429,6 @@ Partial Public Class ClsSITZ
 
         Dim blnReturn As Boolean
         blnReturn = True
-
-        Dim intGyo As Integer
-
-        intGyo = 0
 
         mstrSQL = ""
         mstrSQL = " SELECT "
@@ -525,7 +514,6 @@ Partial Public Class ClsSITZ
 
     Public Function fnc支払伝票_Check() As Integer
 
-        Dim dtrSITZ As OracleDataReader
 
         mstrSQL = ""
         mstrSQL = " SELECT "
@@ -564,7 +552,6 @@ Partial Public Class ClsSITZ
 
     Public Function fnc支払伝票_Check_SEQ() As Integer
 
-        Dim dtrSITZ As OracleDataReader
 
         mstrSQL = ""
         mstrSQL = " SELECT "

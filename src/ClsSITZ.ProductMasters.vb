@@ -145,7 +145,6 @@ Partial Public Class ClsSITZ
         Dim strUPDATE_sql As String
         Dim strINSERT_sql As String       '追加ＳＱＬ文
         Dim strCol As String
-        Dim strSize As String
 
         Fnc品番マスター_新規 = True
 
@@ -154,7 +153,6 @@ Partial Public Class ClsSITZ
         strINSERT_sql = ""
 
         strCol = ""
-        strSize = ""
 
         With mobjHinban
             .mintKAISYA = mintKaisya
@@ -216,14 +214,12 @@ Partial Public Class ClsSITZ
 
         Dim strUPDATE_SQL As String
         Dim strCol As String
-        Dim strSize As String
 
         Fnc品番マスター_変更 = True
 
         'SQL文編集
         strUPDATE_SQL = ""
         strCol = ""
-        strSize = ""
 
         With mobjHinban
             'パラメータ配列クリア
