@@ -1,4 +1,4 @@
-''' <summary>J6 finding slips, J7 and J8 send flags, J9 print flags.</summary>
+''' <summary>Finding slips, send flags and print flags.</summary>
 Public Class FindAndFlagTests
     Inherits DbTest
 

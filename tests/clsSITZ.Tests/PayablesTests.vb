@@ -1,4 +1,4 @@
-''' <summary>J10 consignment data, J11 suppliers without receipt, J12 payables balance, J13 month end.</summary>
+''' <summary>Consignment data, suppliers without receipt, payables balance and month end.</summary>
 Public Class PayablesTests
     Inherits DbTest
 

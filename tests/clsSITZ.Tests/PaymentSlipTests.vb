@@ -1,6 +1,6 @@
 Imports SITZ = clsSITZ.ClsSITZ
 
-''' <summary>J14 payment slips and J15 SQL run for the caller.</summary>
+''' <summary>Payment slips and SQL run for the caller.</summary>
 Public Class PaymentSlipTests
     Inherits DbTest
 

@@ -1,4 +1,4 @@
-''' <summary>J1: reading a purchase slip.</summary>
+''' <summary>Reading a purchase slip.</summary>
 Public Class ReadSlipTests
     Inherits DbTest
 

@@ -1,6 +1,6 @@
 Imports SITZ = clsSITZ.ClsSITZ
 
-''' <summary>J2 registering, J3 registering in the caller's transaction, J5 deleting purchase slips.</summary>
+''' <summary>Registering purchase slips, also in the caller's transaction, and deleting them.</summary>
 Public Class RegisterTests
     Inherits SlipTest
 

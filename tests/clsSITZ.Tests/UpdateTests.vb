@@ -1,6 +1,6 @@
 Imports SITZ = clsSITZ.ClsSITZ
 
-''' <summary>J4: changing a purchase slip, with the cost change.</summary>
+''' <summary>Changing a purchase slip, with the cost change.</summary>
 Public Class UpdateTests
     Inherits SlipTest
 
